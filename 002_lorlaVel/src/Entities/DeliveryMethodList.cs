@@ -1,0 +1,7 @@
+namespace lorlaVel.Entities
+{
+	public class DeliveryMethodList : GuidList
+	{
+		public DeliveryMethodList() { }
+	}
+}

@@ -1,0 +1,7 @@
+namespace lorlaVel.Entities
+{
+	public class SourcePointList : GuidList
+	{
+		public SourcePointList() { }
+	}
+}

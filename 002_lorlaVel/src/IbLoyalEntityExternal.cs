@@ -1,0 +1,10 @@
+namespace lorlaVel
+{
+    /// <summary>
+    /// Does not extend IbLoyalEntity; only the external id.
+    /// </summary>
+    public interface IbLoyalEntityExternal
+    {
+        string ExternalId { get; set; }
+    }
+}

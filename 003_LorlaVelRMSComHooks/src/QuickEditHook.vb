@@ -1,0 +1,16 @@
+Imports System.Reflection
+Imports System.Runtime.InteropServices
+
+''' <summary>
+''' COM clients find this class by its Guid and ProgId, so changing either breaks existing
+''' registrations.
+''' </summary>
+<Guid("EE92FFA0-61EC-4E1E-B399-ED8CEF4DD2DA"), _
+ComVisible(True), _
+ProgId("LorlaVel.RMSComHooks.QuickEditHook")> _
+   Public Class QuickEditHook
+    Public Function Process(session As Object) As Boolean
+        Dim args As Object() = New Object() {session}
+        Return RMSHookAssembly.GetConnectorAssembly().CreateInstance("LorlaVel.POSConnector.RMS.HookProcessing.QuickEditHook", False, BindingFlags.CreateInstance, Nothing, args, Nothing, Nothing).Process
+    End Function
+End Class

@@ -1,0 +1,130 @@
+using System.Collections.Generic;
+using LorlaVel.LoyaltyEngine;
+using LorlaVel.VSFramework.Base.Configuration;
+using LorlaVel.VSFramework.Configuration;
+using lorlaVel.Utilities;
+
+namespace LorlaVel.POSConnector.Core
+{
+    public class ConnectorSettings : Settings, IClientSettings
+    {
+        private static ConnectorSettings _instance;
+        /// <summary>
+        /// Always global level, so every value below is shared by the whole connector rather than
+        /// kept per user or store.
+        /// </summary>
+        private ConnectorSettings(string versionInfo) : base(LorlaVel.VSFramework.Base.Configuration.Settings.Level.Global)
+        {
+            // Throws on a null, empty or whitespace version string, so the singleton is never
+            // built without one.
+            Guard.NotNullOrWhitespace(versionInfo, "versionInfo", null);
+            VersionInfo = versionInfo;
+        }
+
+        /// <summary>
+        /// Replaces any earlier instance and loads stored values at once; Current stays null until
+        /// this has been called.
+        /// </summary>
+        public static void Initialize(string versionInfo)
+        {
+            _instance = new ConnectorSettings(versionInfo);
+            _instance.Load();
+        }
+
+        /// <summary>
+        /// Kept only in memory and never saved with the other settings.
+        /// </summary>
+        [NonPersistConfiguration]
+        public string VersionInfo { get; private set; }
+
+        public static ConnectorSettings Current
+        {
+            get { return _instance; }
+        }
+
+        public string DeviceKey
+        {
+            get { return (string)GetValue("DeviceKey", ""); }
+            set { SetValue("DeviceKey", value); }
+        }
+
+        public string LoginDomain
+        {
+            get { return (string)GetValue("LoginDomain", ""); }
+            set { SetValue("LoginDomain", value); }
+        }
+
+        public string AccessKey
+        {
+            get { return (string)GetValue("AccessKey", ""); }
+            set { SetValue("AccessKey", value); }
+        }
+
+        /// <summary>
+        /// The address settings default to null, not empty, so callers can treat null as "no
+        /// override set".
+        /// </summary>
+        public string LocalEngineUrl      
+        {
+            get { return (string)GetValue("LocalEngineUrl", null); }
+            set { SetValue("LocalEngineUrl", value); }
+        }
+
+        public string OverrideDomainUrl
+        {
+            get { return (string)GetValue("OverrideDomainUrl", null); }
+            set { SetValue("OverrideDomainUrl", value); }
+        }
+
+        public string OverrideLoyaltyUrl
+        {
+            get { return (string)GetValue("OverrideLoyaltyUrl", null); }
+            set { SetValue("OverrideLoyaltyUrl", value); }
+        }
+
+        public string OverrideGridUrl
+        {
+            get { return (string)GetValue("OverrideGridUrl", null); }
+            set { SetValue("OverrideGridUrl", value); }
+        }
+
+        public string OverrideOrderUrl
+        {
+            get { return (string)GetValue("OverrideOrderUrl", null); }
+            set { SetValue("OverrideOrderUrl", value); }
+        }
+
+        public string OverrideLegacyUrl
+        {
+            get { return (string)GetValue("OverrideLegacyUrl", null); }
+            set { SetValue("OverrideLegacyUrl", value); }
+        }
+
+        public string OverridePOSSnippetUrl
+        {
+            get { return (string)GetValue("OverridePOSSnippetUrl", null); }
+            set { SetValue("OverridePOSSnippetUrl", value); }
+        }
+
+        public List<string> CustomerQuickSetButtons
+        {
+            // A missing setting gives a fresh empty list each time; adding to that list changes
+            // nothing until it is assigned back through the setter.
+            get { return (List<string>)GetValue("CustomerQuickSetButtons", new List<string>()); }
+            set { SetValue("CustomerQuickSetButtons", value); }
+        }
+
+        public string PartnerLogoUrl
+        {
+            get { return (string)GetValue("PartnerLogoUrl", null); }
+            set { SetValue("PartnerLogoUrl", value); }
+        }
+
+        public bool OverrideDisable
+        {
+            // Reads false when the value has never been stored.
+            get { return (bool)GetValue("OverrideDisable", false); }
+            set { SetValue("OverrideDisable", value); }
+        }
+    }
+}

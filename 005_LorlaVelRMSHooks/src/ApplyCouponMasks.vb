@@ -1,0 +1,5 @@
+''' <summary>
+''' Holds no members, so nothing in this file runs or keeps state.
+''' </summary>
+Public Class ApplyCouponMasks
+End Class

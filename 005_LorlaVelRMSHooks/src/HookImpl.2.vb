@@ -1,0 +1,4 @@
+Imports lorlaVel.Objects
+Partial Class HookImpl
+
+End Class

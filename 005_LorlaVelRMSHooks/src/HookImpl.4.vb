@@ -1,0 +1,4 @@
+Imports LorlaVel.VSFramework.OrderProcessing
+
+Partial Class HookImpl
+End Class

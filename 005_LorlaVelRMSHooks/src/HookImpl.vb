@@ -1,0 +1,4 @@
+Imports LorlaVel.VSFramework
+Partial Class HookImpl
+
+End Class

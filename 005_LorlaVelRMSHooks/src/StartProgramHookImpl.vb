@@ -1,0 +1,15 @@
+Imports LorlaVel.VSFramework
+
+Partial Public Class StartProgramHookImpl
+    Inherits BaseHookImpl
+
+    ''' <summary>
+    ''' Handles HookInitialization. The body is empty, so this hook adds no setup.
+    ''' </summary>
+    Private Sub Init() Handles Me.HookInitialization
+
+
+    End Sub
+
+
+End Class

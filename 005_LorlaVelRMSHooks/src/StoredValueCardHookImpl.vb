@@ -1,0 +1,14 @@
+Imports LorlaVel.VSFramework
+
+Partial Public Class StoredValueCardHookImpl
+    Inherits BaseHookImpl
+
+	''' <summary>
+	''' Handles HookInitialization. The body is empty, so this hook adds no setup.
+	''' </summary>
+	Private Sub Init() Handles Me.HookInitialization
+
+    End Sub
+
+
+End Class
