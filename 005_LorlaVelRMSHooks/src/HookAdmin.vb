@@ -111,7 +111,7 @@ Public Class HookAdmin
 
         Dim hookNum As Integer = CInt(regKey.GetValue("Count"))
         Dim j As Integer = 0
-        For Each keyName In regKey.GetSubKeyNames
+        For Each keyName In regKey.GetSubKeyNames.OrderBy(Function(n) n, StringComparer.Ordinal)
             Dim thisRegKey As Microsoft.Win32.RegistryKey = regKey.OpenSubKey(keyName)
             Dim objectName As String = CStr(thisRegKey.GetValue("ObjectName", ""))
             If objectName.StartsWith("EVTRMSHooks") Or objectName.StartsWith("LorlaVel.RMSHooks") Or objectName.StartsWith("LorlaVel.RMSComHooks") Then
@@ -119,8 +119,8 @@ Public Class HookAdmin
                 ' removal.
                 hookNum -= 1  ' Decrement the count.
             Else
-                ' Assumes subkey names are numeric and listed in ascending order; slot j was
-                ' already visited, so it exists.
+                ' Subkey names are numeric and walked in ascending order; slot j was already
+                ' visited, so it exists.
                 If j <> CInt(keyName) Then ' We have a gap to close up
                     Dim renumRegKey As Microsoft.Win32.RegistryKey = regKey.OpenSubKey(j.ToString("000"), True)
                     renumRegKey.SetValue("Caption", thisRegKey.GetValue("Caption"))
