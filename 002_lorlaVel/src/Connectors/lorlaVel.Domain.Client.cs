@@ -109,7 +109,7 @@ namespace lorlaVel.Entities
         LoyaltyProgram = 3,
     }
 
-    public interface IEntityReference : IEntity, lorlaVel.Entities.ISystemExternalIds
+    public interface IEntityReference : IEntity, lorlaVel.ISystemExternalIds
     {
         int Id { get; set; }
         string Code { get; set; }

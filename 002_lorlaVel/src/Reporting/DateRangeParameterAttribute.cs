@@ -19,7 +19,7 @@ namespace lorlaVel.Reporting
             this.Name = name;
             this.DisplayName = displayName;
             this.Order = order;
-            this.ParameterType = ParameterType.DateRange;
+            this.ParameterType = ParameterType.DateTimeRange;
             
             // All maps to a null default so the filter starts empty; Custom maps to no default so
             // no preset period is chosen; any other range type is applied as the default.

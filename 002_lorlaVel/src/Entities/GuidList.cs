@@ -1,0 +1,10 @@
+using System;
+using System.Collections.Generic;
+
+namespace lorlaVel.Entities
+{
+	public class GuidList : List<Guid>
+	{
+		public GuidList() { }
+	}
+}
