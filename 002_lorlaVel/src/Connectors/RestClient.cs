@@ -52,7 +52,7 @@ namespace lorlaVel.Connectors
         {
             message.Headers.Accept.Add(new MediaTypeWithQualityHeaderValue("application/json"));
             if (!string.IsNullOrEmpty(AccessKey))
-                message.Headers.Add("X-AccessKey", AccessKey);
+                message.Headers.Add(ServiceRoutes.AccessKeyHeader, AccessKey);
 
             using (message)
             using (var response = await Http.SendAsync(message, token ?? CancellationToken.None).ConfigureAwait(false))
