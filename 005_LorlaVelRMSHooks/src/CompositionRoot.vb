@@ -8,11 +8,11 @@ Imports lorlaVel.Rms.Implementation
     Public Shared LoyaltyClient As POSConnector.Core.ILoyaltyClient
 
     ''' <summary>
-    ''' Builds the shared client from ConnectorSettings.Current. LoyaltyClient stays Nothing
+    ''' Takes the client of the process (CompositeRoot.Client). LoyaltyClient stays Nothing
     ''' until this runs.
     ''' </summary>
     Public Shared Sub Inititalize()
-        LoyaltyClient = New POSConnector.Core.LoyaltyClient(POSConnector.Core.ConnectorSettings.Current)
+        LoyaltyClient = POSConnector.RMS.CompositeRoot.Client
     End Sub
 End Class
 

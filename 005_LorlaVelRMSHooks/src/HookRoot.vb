@@ -6,14 +6,14 @@ Public Class HookRoot
 
     Private Shared _loyaltyClient As ILoyaltyClient
     ''' <summary>
-    ''' The client is created on first read. ConnectorSettings.Initialize gets the version text
-    ''' before Current is read, and every hook then shares the one client.
+    ''' Read on first use. ConnectorSettings.Initialize gets the version text first, and every
+    ''' hook then shares the one client of the process (CompositeRoot.Client).
     ''' </summary>
     Public Shared ReadOnly Property LoyaltyClient As ILoyaltyClient
         Get
             If _loyaltyClient Is Nothing Then
                 POSConnector.Core.ConnectorSettings.Initialize(AppVersion)
-                _loyaltyClient = New POSConnector.Core.LoyaltyClient(POSConnector.Core.ConnectorSettings.Current)
+                _loyaltyClient = POSConnector.RMS.CompositeRoot.Client
             End If
             Return _loyaltyClient
         End Get

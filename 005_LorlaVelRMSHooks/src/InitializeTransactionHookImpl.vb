@@ -22,10 +22,10 @@ Public Class InitializeTransactionHookImpl
 
 	Public Function Process() As Boolean
 		InitializeTransInfo()
-		' The flag is set after the find-customer prompt below. The next call only clears it
-		' and returns.
-		If HookUtils.CompletingTransaction Then
-			HookUtils.CompletingTransaction = False
+		' The flag is set by the print-receipt hook and after the find-customer prompt below.
+		' The next call only clears it and returns.
+		If CompletingTransaction Then
+			CompletingTransaction = False
 			Return True
 		End If
 
@@ -78,7 +78,7 @@ Public Class InitializeTransactionHookImpl
 
 			If LoyaltyClient.EnabledAndOnline AndAlso LoyaltyClient.Settings.FindCustomerOnInitializeTransaction Then
 				ShowFindCustomer(False, False)
-				HookUtils.CompletingTransaction = True
+				CompletingTransaction = True
 			End If
 
 			LogProcessTime("InitializeTransactionHook", startTime)

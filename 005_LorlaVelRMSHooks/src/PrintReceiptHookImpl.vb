@@ -11,8 +11,8 @@ Imports LorlaVel.VSFramework.Entities
 Imports LorlaVel.VSFramework.Logging
 Imports LorlaVel.VSFramework.Mapper
 
-Public Class PrintReceiptHookImpl
-    Inherits BaseHook
+Partial Public Class PrintReceiptHookImpl
+    Inherits BaseHookImpl
 
     Public Sub New(ByVal session As Object)
         MyBase.New(POSConnector.RMS.CompositeRoot.Client, session)
@@ -66,8 +66,8 @@ Public Class PrintReceiptHookImpl
 
         If RMSHelpers.CheckForInvalidDbVersion() Then Return
 
-        If Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.Order AndAlso
-           Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.SalesTransaction Then Return
+        If Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.WorkOrder AndAlso
+           Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.Sales Then Return
 
         Dim transInfo = GetTransInfo()
 

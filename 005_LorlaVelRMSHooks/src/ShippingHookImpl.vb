@@ -161,7 +161,7 @@ Public Class ShippingHookImpl
             Exit Sub
         Else
             'shipping price is never a sale price
-            shipTrx.PriceSource = LorlaVel.POSConnector.RMS.RMSWrappers.POSTransactionEntry.PriceSources.PriceOverride
+            shipTrx.PriceSource = LorlaVel.POSConnector.RMS.RMSWrappers.POSTransactionEntry.PriceSourceCode.CashierSet
         End If
     End Sub
 
@@ -226,7 +226,7 @@ Public Class ShippingHookImpl
         End If
 
         'Check for sales privilege
-        If Not Me.Session.Cashier.HasPrivilege(POSCashier.Privileges.ChangeTaxFlag) Then
+        If Not Me.Session.Cashier.HasPrivilege(POSCashier.Privileges.AccessTaxing) Then
             ' Shipping turns off tax on order entries, which needs this privilege.
             RMSHelpers.DisplayMessageBox("lorlaVel POS Connector", _
                 "You must have the privilege to set taxing information when shipping an order.", _

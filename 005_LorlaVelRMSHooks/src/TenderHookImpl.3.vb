@@ -10,7 +10,7 @@ Imports System.Threading
 ''' Tender hooks for the checkout. Validate runs before payment, Accept after a tender is taken, and
 ''' Void runs the loyalty and gift card handling.
 ''' </summary>
-Public Class TenderHookImpl
+Partial Public Class TenderHookImpl
     Inherits BaseHookImpl
 
 #Region " Validate Tender Hook "

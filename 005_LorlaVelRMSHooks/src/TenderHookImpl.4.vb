@@ -1,7 +1,7 @@
 Imports LorlaVel.POSConnector.Core
 Imports LorlaVel.POSConnector.RMS
 
-Public Class TenderHookImpl
+Partial Public Class TenderHookImpl
     Inherits BaseHookImpl
 
     ''' <summary>

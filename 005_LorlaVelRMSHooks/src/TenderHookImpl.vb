@@ -18,7 +18,7 @@ Imports lorlaVel.Utilities
 ''' calculation, collects gift card activations and top-ups, takes loyalty and gift card tenders,
 ''' and asks the loyalty service to approve the cart. Returning False stops the tender.
 ''' </summary>
-Public Class TenderHookImpl
+Partial Public Class TenderHookImpl
     Inherits LoyaltyEngineHook
 
     Public Sub New(session As Object)
