@@ -227,7 +227,7 @@ namespace RmsPos
 
     public class Cashier
     {
-        internal HashSet<int> DeniedPrivileges = new HashSet<int>();
+        public HashSet<int> DeniedPrivileges = new HashSet<int>();
 
         public int ID { get; set; }
         public string Number { get; set; }
