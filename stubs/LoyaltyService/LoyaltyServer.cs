@@ -74,10 +74,12 @@ namespace LoyaltyService
             Add("POST", le, ServiceRoutes.CartCommit, true, c => _state.Commit(c.Body<lorlaVel.Connectors.LoyaltyEngine.CommitCartCommand>()));
             Add("POST", le, ServiceRoutes.CartAddRuleExclusions, true, c => { var b = c.Body<lorlaVel.Connectors.LoyaltyEngine.AddRuleExclusionsCommand>(); return _state.ChangeExclusions(b.CartUid, b.Rules, true); });
             Add("POST", le, ServiceRoutes.CartRemoveRuleExclusions, true, c => { var b = c.Body<lorlaVel.Connectors.LoyaltyEngine.RemoveRuleExclusionsCommand>(); return _state.ChangeExclusions(b.CartUid, b.Rules, false); });
+            Add("POST", le, ServiceRoutes.CartAddCoupons, true, c => _state.AddCoupons(c.Body<lorlaVel.Connectors.LoyaltyEngine.AddCouponsCommand>()));
             Add("GET", le, ServiceRoutes.Cart, true, c => _state.GetCart(c.Guid(0)));
             Add("GET", le, ServiceRoutes.CartCustomer, true, c => _state.GetCart(c.Guid(0)).Cart.Customer);
             Add("DELETE", le, ServiceRoutes.CartCustomer, true, c => _state.ClearCustomer(c.Guid(0)));
             Add("POST", le, ServiceRoutes.CustomerSave, true, c => _state.SaveCustomer(c.Body<lorlaVel.Connectors.LoyaltyEngine.SaveCustomerCommand>()));
+            Add("GET", le, ServiceRoutes.CustomerSearch, true, c => _state.Seed.Customers.Where(x => string.Equals(x.Code, c.Id(0), StringComparison.OrdinalIgnoreCase)).Cast<lorlaVel.Connectors.LoyaltyEngine.Customer>().ToList());
             Add("GET", le, ServiceRoutes.Customer, true, c => _state.GetCustomer(c.Guid(0)));
 
             // Payments.

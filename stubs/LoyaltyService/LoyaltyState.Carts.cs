@@ -40,7 +40,7 @@ namespace LoyaltyService
         public CalculatedCart Calculate(CalculateCartCommand command)
         {
             var sent = command.Cart ?? throw new ServiceException(HttpStatusCode.BadRequest, "CartRequired", "A cart is required.");
-            var uid = sent.Uid;
+            var uid = sent.Uid != Guid.Empty ? sent.Uid : command.CartUid;
             if (uid == Guid.Empty && Guid.TryParseExact(sent.Token ?? "", "N", out var fromToken) && _carts.ContainsKey(fromToken))
                 uid = fromToken;
             if (uid == Guid.Empty)
@@ -79,10 +79,13 @@ namespace LoyaltyService
             var summary = new TransactionLoyaltySummary { RuleExclusions = state.Exclusions.ToList() };
             var customer = cart.Customer != null && cart.Customer.Uid != Guid.Empty ? Seed.Customers.FirstOrDefault(c => c.Uid == cart.Customer.Uid) : null;
 
+            // Line and order discounts are worked out as line totals, then given per unit.
+            var lineDiscount = cart.Lines.ToDictionary(l => l, l => 0m);
+            var orderDiscount = cart.Lines.ToDictionary(l => l, l => 0m);
             foreach (var line in cart.Lines)
             {
                 line.SalePrice = line.Price;
-                line.Discount = 0;
+                line.DiscountReasonCode = null;
                 var priceRule = Seed.PriceRules.FirstOrDefault(r => Same(r.ProductCode, line.ProductCode) && (r.PriceLevelCode == null || Same(r.PriceLevelCode, cart.PriceLevelCode)) && !IsExcluded(state, r.Uid, r.Code));
                 if (priceRule != null)
                 {
@@ -90,9 +93,10 @@ namespace LoyaltyService
                     if (!summary.AppliedPrices.Any(p => p.RuleUid == priceRule.Uid))
                         summary.AppliedPrices.Add(new CartPrice { RuleUid = priceRule.Uid, Code = priceRule.Code, Name = priceRule.Name, ProductCode = priceRule.ProductCode, Price = priceRule.Price });
                 }
-                line.Total = Round(line.SalePrice * line.Quantity);
             }
-            cart.Subtotal = cart.Lines.Sum(l => l.Total);
+            Func<CartLine, decimal> total = l => Round(l.SalePrice * l.Quantity);
+            Func<CartLine, decimal> left = l => total(l) - lineDiscount[l] - orderDiscount[l];
+            cart.Subtotal = cart.Lines.Sum(total);
 
             var appliedRules = new List<DiscountRule>();
             foreach (var rule in Seed.DiscountRules)
@@ -106,23 +110,33 @@ namespace LoyaltyService
                 decimal amount = 0;
                 if (rule.ProductCode != null)
                 {
-                    foreach (var line in cart.Lines.Where(l => Same(l.ProductCode, rule.ProductCode)))
+                    foreach (var line in cart.Lines.Where(l => Same(l.ProductCode, rule.ProductCode) && left(l) > 0))
                     {
-                        var off = Math.Min(line.Total - line.Discount, Round(line.Total * rule.Percent / 100 + rule.Amount * line.Quantity));
-                        line.Discount += off;
+                        var off = Math.Min(left(line), Round(total(line) * rule.Percent / 100 + rule.Amount * line.Quantity));
+                        lineDiscount[line] += off;
+                        line.DiscountReasonCode = line.DiscountReasonCode ?? rule.Code;
                         amount += off;
                     }
                 }
                 else
                 {
-                    amount = Math.Min(cart.Lines.Sum(l => l.Total - l.Discount), Round(cart.Subtotal * rule.Percent / 100 + rule.Amount));
-                    Spread(cart.Lines, amount);
+                    amount = Math.Min(cart.Lines.Sum(left), Round(cart.Subtotal * rule.Percent / 100 + rule.Amount));
+                    Spread(cart.Lines.Where(l => left(l) > 0).ToList(), amount, left, orderDiscount);
+                    foreach (var line in cart.Lines.Where(l => orderDiscount[l] > 0))
+                        line.DiscountReasonCode = line.DiscountReasonCode ?? rule.Code;
                 }
                 if (amount <= 0)
                     continue;
                 appliedRules.Add(rule);
                 summary.AppliedDiscounts.Add(new CartDiscount { RuleUid = rule.Uid, Code = rule.Code, Name = rule.Name, Amount = amount });
                 summary.AppliedPromotions.Add(new Rule { Uid = rule.Uid, Code = rule.Code, Name = rule.Name });
+            }
+
+            foreach (var line in cart.Lines)
+            {
+                line.Discount = line.Quantity == 0 ? 0 : Math.Round(lineDiscount[line] / line.Quantity, 3);
+                line.OrderDiscount = line.Quantity == 0 ? 0 : Math.Round(orderDiscount[line] / line.Quantity, 3);
+                line.NetPrice = line.SalePrice - line.Discount - line.OrderDiscount;
             }
 
             foreach (var code in cart.CouponCodes)
@@ -138,7 +152,7 @@ namespace LoyaltyService
                 });
             }
 
-            cart.Discount = cart.Lines.Sum(l => l.Discount);
+            cart.Discount = cart.Lines.Sum(l => lineDiscount[l] + orderDiscount[l]);
             cart.Total = cart.Subtotal - cart.Discount;
             cart.Token = cart.Uid.ToString("N");
 
@@ -171,19 +185,19 @@ namespace LoyaltyService
         private static decimal Round(decimal value) => Math.Round(value, 2, MidpointRounding.AwayFromZero);
 
         /// <summary>
-        /// Spreads a cart discount over the lines by what is left of each, the rounding rest on the
-        /// last line that has room.
+        /// Spreads an order discount over the lines by what is left of each, the rounding rest on
+        /// the last line.
         /// </summary>
-        private static void Spread(IList<CartLine> lines, decimal amount)
+        private static void Spread(IList<CartLine> lines, decimal amount, Func<CartLine, decimal> left, Dictionary<CartLine, decimal> orderDiscount)
         {
-            var open = lines.Where(l => l.Total - l.Discount > 0).ToList();
-            var base_ = open.Sum(l => l.Total - l.Discount);
-            var left = amount;
-            for (int i = 0; i < open.Count; i++)
+            var lefts = lines.Select(left).ToList();
+            var base_ = lefts.Sum();
+            var rest = amount;
+            for (int i = 0; i < lines.Count; i++)
             {
-                var share = i == open.Count - 1 ? left : Math.Min(left, Round(amount * (open[i].Total - open[i].Discount) / base_));
-                open[i].Discount += share;
-                left -= share;
+                var share = i == lines.Count - 1 ? rest : Math.Min(rest, Round(amount * lefts[i] / base_));
+                orderDiscount[lines[i]] += share;
+                rest -= share;
             }
         }
 
@@ -238,8 +252,6 @@ namespace LoyaltyService
 
             state.Cart.Payments = command.Payments ?? new List<CartPayment>();
             state.Cart.ReferenceNumber = command.CartSourceExternalId ?? state.Cart.ReferenceNumber;
-            foreach (var line in state.Cart.Lines)
-                line.Committed = true;
             state.Committed = true;
 
             var commitment = new CartCommitment { Cart = state.Cart };
@@ -275,9 +287,16 @@ namespace LoyaltyService
 
         public CalculatedCart AddCoupon(Guid cartUid, string code)
         {
-            var state = CartOrNew(cartUid);
-            if (!state.Cart.CouponCodes.Contains(code, StringComparer.OrdinalIgnoreCase))
-                state.Cart.CouponCodes.Add(code);
+            CartOrNew(cartUid);
+            return AddCoupons(new AddCouponsCommand { CartUid = cartUid, CouponCodes = { code } });
+        }
+
+        public CalculatedCart AddCoupons(AddCouponsCommand command)
+        {
+            var state = FindCart(command.CartUid);
+            foreach (var code in command.CouponCodes ?? new List<string>())
+                if (!state.Cart.CouponCodes.Contains(code, StringComparer.OrdinalIgnoreCase))
+                    state.Cart.CouponCodes.Add(code);
             return Recalculate(state);
         }
 

@@ -29,10 +29,12 @@ namespace lorlaVel.Connectors
         public const string CartCommit = "api/v1/Carts/Commit";
         public const string CartAddRuleExclusions = "api/v1/Carts/RuleExclusions/Add";
         public const string CartRemoveRuleExclusions = "api/v1/Carts/RuleExclusions/Remove";
+        public const string CartAddCoupons = "api/v1/Carts/Coupons/Add";
         public const string Cart = "api/v1/Carts/{0}";
         public const string CartCustomer = "api/v1/Carts/{0}/Customer";
         public const string Customer = "api/v1/Customers/{0}";
         public const string CustomerSave = "api/v1/Customers/Save";
+        public const string CustomerSearch = "api/v1/Customers/Search/{0}";
 
         // Payments
         public const string GiftCardActivate = "api/v1/GiftCards/Activate";

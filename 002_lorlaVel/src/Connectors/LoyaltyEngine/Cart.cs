@@ -68,22 +68,28 @@ namespace lorlaVel.Connectors.LoyaltyEngine.Entities
 {
     /// <summary>
     /// One line of a cart. The POS sends product, quantity and its price; the engine returns the
-    /// price it applies and the line's discount.
+    /// unit price it applies and the per-unit discounts, line rules first, then the order's share.
     /// </summary>
     public class CartLine
     {
-        public int LineNumber { get; set; }
         /// <summary>
         /// The POS's own key for the line, returned unchanged.
         /// </summary>
         public string ExternalKey { get; set; }
         public string ProductCode { get; set; }
-        public string Description { get; set; }
+        public string ProductName { get; set; }
         public decimal Quantity { get; set; }
         public decimal Price { get; set; }
         public decimal SalePrice { get; set; }
         public decimal Discount { get; set; }
-        public decimal Total { get; set; }
-        public bool Committed { get; set; }
+        public decimal OrderDiscount { get; set; }
+        /// <summary>
+        /// SalePrice less both discounts.
+        /// </summary>
+        public decimal NetPrice { get; set; }
+        /// <summary>
+        /// The code of the rule that discounted the line.
+        /// </summary>
+        public string DiscountReasonCode { get; set; }
     }
 }

@@ -3,9 +3,13 @@ using System.Collections.Generic;
 
 namespace lorlaVel.Connectors.LoyaltyEngine
 {
+    /// <summary>
+    /// CartUid names the cart when Cart.Uid is empty.
+    /// </summary>
     public class CalculateCartCommand
     {
         public Guid Uid { get; set; }
+        public Guid CartUid { get; set; }
         public Cart Cart { get; set; }
     }
 
@@ -42,6 +46,16 @@ namespace lorlaVel.Connectors.LoyaltyEngine
         public Guid Uid { get; set; }
         public Guid CartUid { get; set; }
         public List<Rule> Rules { get; set; } = new List<Rule>();
+    }
+
+    /// <summary>
+    /// Coupon codes the next calculation of the cart applies.
+    /// </summary>
+    public class AddCouponsCommand
+    {
+        public Guid Uid { get; set; }
+        public Guid CartUid { get; set; }
+        public IList<string> CouponCodes { get; set; } = new List<string>();
     }
 
     public class SaveCustomerCommand

@@ -67,6 +67,11 @@ namespace lorlaVel.Connectors.LoyaltyEngine
             return _client.PostAsync<AddRuleExclusionsCommand, CalculatedCart>(new RestRequest<AddRuleExclusionsCommand>(ServiceRoutes.CartAddRuleExclusions, command), token);
         }
 
+        public Task<CalculatedCart> AddCouponsAsync(AddCouponsCommand command, CancellationToken? token = null)
+        {
+            return _client.PostAsync<AddCouponsCommand, CalculatedCart>(new RestRequest<AddCouponsCommand>(ServiceRoutes.CartAddCoupons, command), token);
+        }
+
         public Task<CalculatedCart> RemoveRuleExclusionAsync(RemoveRuleExclusionsCommand command, CancellationToken? token = null)
         {
             return _client.PostAsync<RemoveRuleExclusionsCommand, CalculatedCart>(new RestRequest<RemoveRuleExclusionsCommand>(ServiceRoutes.CartRemoveRuleExclusions, command), token);
@@ -85,6 +90,14 @@ namespace lorlaVel.Connectors.LoyaltyEngine
         public Task<Customer> GetAsync(Guid customerUid, CancellationToken? token = null)
         {
             return _client.GetAsync<Customer>(new RestRequest(ServiceRoutes.Format(ServiceRoutes.Customer, customerUid)), token);
+        }
+
+        /// <summary>
+        /// The customers whose code is the one given: none, one, or several.
+        /// </summary>
+        public Task<List<Customer>> SearchAsync(string code, CancellationToken? token = null)
+        {
+            return _client.GetAsync<List<Customer>>(new RestRequest(ServiceRoutes.Format(ServiceRoutes.CustomerSearch, code)), token);
         }
 
         public Task<CommandResult<Customer>> SaveAsync(SaveCustomerCommand command, CancellationToken? token = null)
