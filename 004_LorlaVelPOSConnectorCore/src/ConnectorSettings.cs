@@ -126,5 +126,95 @@ namespace LorlaVel.POSConnector.Core
             get { return (bool)GetValue("OverrideDisable", false); }
             set { SetValue("OverrideDisable", value); }
         }
+
+        public string DevicePassword
+        {
+            get { return (string)GetValue("DevicePassword", ""); }
+            set { SetValue("DevicePassword", value); }
+        }
+
+        /// <summary>
+        /// The order-processing service is reached at StandardUrl unless UseDefaultUrl is off, then
+        /// at CustomUrl.
+        /// </summary>
+        public bool UseDefaultUrl
+        {
+            get { return (bool)GetValue("UseDefaultUrl", true); }
+            set { SetValue("UseDefaultUrl", value); }
+        }
+
+        public string CustomUrl
+        {
+            get { return (string)GetValue("CustomUrl", ""); }
+            set { SetValue("CustomUrl", value); }
+        }
+
+        /// <summary>
+        /// The device profile's legacy address (or OverrideLegacyUrl), set by the loyalty client
+        /// when it registers.
+        /// </summary>
+        [NonPersistConfiguration]
+        public string StandardUrl { get; set; }
+
+        /// <summary>Other names of DeviceKey and OverrideLoyaltyUrl used by the settings pages.</summary>
+        public string DeviceAccessKey
+        {
+            get { return DeviceKey; }
+            set { DeviceKey = value; }
+        }
+
+        public string LoyaltyDeviceKey
+        {
+            get { return DeviceKey; }
+            set { DeviceKey = value; }
+        }
+
+        public string LoyaltyCustomUrl
+        {
+            get { return OverrideLoyaltyUrl; }
+            set { OverrideLoyaltyUrl = value; }
+        }
+
+        public bool CashierBypassAddressValidation
+        {
+            get { return (bool)GetValue("CashierBypassAddressValidation", false); }
+            set { SetValue("CashierBypassAddressValidation", value); }
+        }
+
+        public bool ManagerBypassAddressValidation
+        {
+            get { return (bool)GetValue("ManagerBypassAddressValidation", false); }
+            set { SetValue("ManagerBypassAddressValidation", value); }
+        }
+
+        public bool ShowScanToRedeemQuantity
+        {
+            get { return (bool)GetValue("ShowScanToRedeemQuantity", false); }
+            set { SetValue("ShowScanToRedeemQuantity", value); }
+        }
+
+        public bool ShowScanToRedeemAmount
+        {
+            get { return (bool)GetValue("ShowScanToRedeemAmount", false); }
+            set { SetValue("ShowScanToRedeemAmount", value); }
+        }
+
+        public bool EnableEmailAutoRegistration
+        {
+            get { return (bool)GetValue("EnableEmailAutoRegistration", false); }
+            set { SetValue("EnableEmailAutoRegistration", value); }
+        }
+
+        public bool CashierOverrideEmailAutoRegistration
+        {
+            get { return (bool)GetValue("CashierOverrideEmailAutoRegistration", false); }
+            set { SetValue("CashierOverrideEmailAutoRegistration", value); }
+        }
+
+        public bool ManagerOverrideEmailAutoRegistration
+        {
+            get { return (bool)GetValue("ManagerOverrideEmailAutoRegistration", false); }
+            set { SetValue("ManagerOverrideEmailAutoRegistration", value); }
+        }
     }
 }

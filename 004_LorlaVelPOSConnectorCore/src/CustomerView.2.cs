@@ -16,6 +16,7 @@ using LorlaVel.Controls;
 using System.Drawing;
 using System.Threading;
 using LorlaVel.Controls.Extensions;
+using POSConnector.Core.Services;
 
 namespace LorlaVel.POSConnector.Core
 {

@@ -3,7 +3,6 @@ using System.Diagnostics;
 using System.IO;
 using System.Reflection;
 using System.Windows.Forms;
-using lorlaVel.Interfaces;
 using lorlaVel.Utilities;
 using LorlaVel.VSFramework;
 

@@ -1,4 +1,5 @@
 using lorlaVel.Connectors.LoyaltyEngine;
+using Engagements = lorlaVel.Connectors.LoyaltyEngine.Engagements;
 using LorlaVel.VSFramework.Base.Utilities;
 using Newtonsoft.Json;
 using System;

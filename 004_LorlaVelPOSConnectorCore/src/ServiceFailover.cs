@@ -54,7 +54,7 @@ namespace LorlaVel.POSConnector.Core
 
 					case FailoverState.Secondary:
 					case FailoverState.PrimaryReady:
-						return PrimaryService;
+						return _createSecondary();
 
 					default:
 						return default(T);
@@ -91,7 +91,7 @@ namespace LorlaVel.POSConnector.Core
 			// The loop also ends if Reset sets the state to Primary in the meantime.
 			while (_state != FailoverState.Primary)
 			{
-				if (await _testPrimaryAsync(_primary).ConfigureAwait(false))
+				if (await _testPrimaryAsync(PrimaryService).ConfigureAwait(false))
 				{
 					_state = FailoverState.PrimaryReady;
 					break;

@@ -7,6 +7,7 @@ using System.Text;
 
 using LorlaVel.VSFramework.OrderProcessing;
 using LorlaVel.VSFramework.Wrappers;
+using LorlaVel.POSConnector.Core;
 
 namespace LorlaVel.POSConnector
 {
@@ -78,6 +79,16 @@ namespace LorlaVel.POSConnector
 		{
 			InitializeComponent();
 		}
+
+        /// <summary>
+        /// The client finds the referral and gift customers.
+        /// </summary>
+        public ClubSignupWizard(ILoyaltyClient client) : this()
+        {
+            _client = client;
+        }
+
+        private readonly ILoyaltyClient _client;
 
         #endregion
         #region Wizard Form Events
@@ -765,7 +776,7 @@ namespace LorlaVel.POSConnector
 
         private void btnReferralCustomer_Click(object sender, EventArgs e)
         {
-            using (SelectCustomer dlg = new SelectCustomer())
+            using (SelectCustomer dlg = new SelectCustomer(_client))
             {
                 if (dlg.ShowDialog(this) == DialogResult.OK)
                 {
@@ -781,7 +792,7 @@ namespace LorlaVel.POSConnector
 
         private void btnGiftCustomer_Click(object sender, EventArgs e)
         {
-            using (SelectCustomer dlg = new SelectCustomer())
+            using (SelectCustomer dlg = new SelectCustomer(_client))
             {
                 if (dlg.ShowDialog(this) == DialogResult.OK)
                 {

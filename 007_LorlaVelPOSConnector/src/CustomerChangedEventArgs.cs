@@ -3,7 +3,7 @@ using System;
 using LorlaVel.VSFramework.OrderProcessing;
 
 
-namespace LorlaVel.POSConnector
+namespace LorlaVel.POSConnector.Core
 {
     /// <summary>
     /// Carries the customer reference passed to the constructor.

@@ -1,4 +1,4 @@
-namespace LorlaVel.POSConnector
+namespace LorlaVel.POSConnector.Core
 {
     partial class DuplicateCustomerResolution
     {

@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-namespace LorlaVel.POSConnector
+namespace LorlaVel.POSConnector.Core
 {
 	public interface IConfiguration
 	{
@@ -10,5 +10,8 @@ namespace LorlaVel.POSConnector
 		/// Owner for dialogs, so they open modal over the settings window.
 		/// </summary>
 		IWin32Window GetOwnerWindow();
+		Form GetOwnerForm();
+		void ConfigChanged();
+		void SetAcceptButton(Button button);
 	}
 }

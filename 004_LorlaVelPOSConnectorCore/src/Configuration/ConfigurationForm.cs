@@ -360,6 +360,19 @@ namespace LorlaVel.POSConnector.Core.Configuration
             AcceptButton = button;
         }
 
+        /// <inheritdoc />
+        /// <remarks>Each page saves through its own buttons; the form has no OK button to update.</remarks>
+        public void UpdateButtonState()
+        {
+        }
+
+        /// <inheritdoc />
+        /// <remarks>This form hosts no extension objects.</remarks>
+        public object RequestExtensionObject(string title)
+        {
+            return null;
+        }
+
         private void ConfigurationForm_FormClosing(object sender, FormClosingEventArgs e)
         {
             if (e.CloseReason == CloseReason.UserClosing && _configChanged)
