@@ -5,6 +5,7 @@ using LorlaVel.CommonControls;
 using LorlaVel.VSFramework.Logging;
 using LorlaVel.VSFramework;
 using System.Windows.Forms;
+using LorlaVel.POSConnector.Core;
 
 
 

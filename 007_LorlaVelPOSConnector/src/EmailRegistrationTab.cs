@@ -1,6 +1,7 @@
 using System;
 using System.Windows.Forms;
 using LorlaVel.VSFramework;
+using LorlaVel.POSConnector.Core;
 
 namespace LorlaVel.POSConnector
 {

@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using LorlaVel.VSFramework.Configuration;
 using LorlaVel.CommonControls;
 using LorlaVel.VSFramework;
+using LorlaVel.POSConnector.Core;
 
 namespace LorlaVel.POSConnector
 {
