@@ -45,14 +45,20 @@ namespace LoyaltyService
         public bool Active { get; set; }
     }
 
-    public class OrderProcessingShippingService : ShippingService
+    public class OrderProcessingShippingService
     {
+        public string Name { get; set; }
+        public string ShippingCarrier { get; set; }
         public decimal BaseCharge { get; set; }
         public decimal ChargePerUnit { get; set; }
     }
 
-    public class OrderProcessingProductBalance : FrequentBuyerProductBalance
+    public class OrderProcessingProductBalance
     {
+        public Guid ProductUid { get; set; }
+        public string ProductCode { get; set; }
+        public string ProductName { get; set; }
+        public decimal Quantity { get; set; }
         public int CustomerId { get; set; }
         public int ProgramId { get; set; }
     }
