@@ -36,9 +36,19 @@ namespace LorlaVel.VSFramework.OrderProcessing
     [DataContract(Namespace = Ns.Value)]
     public class Client
     {
-        [Flags] public enum Entities { None = 0, Stores = 1 }
+        [Flags] public enum Entities { None = 0 }
         [DataMember] public int Id { get; set; }
         [DataMember] public string Name { get; set; }
+        [DataMember] public string DefaultCountry { get; set; }
+        [DataMember] public CustomerLabels CustomerLabels { get; set; }
+    }
+
+    /// <summary>What the client calls its loyalty balances.</summary>
+    [DataContract(Namespace = Ns.Value)]
+    public class CustomerLabels
+    {
+        [DataMember] public string LoyaltyPoints { get; set; }
+        [DataMember] public string LoyaltyDollars { get; set; }
     }
 
     [DataContract(Namespace = Ns.Value)]
@@ -169,6 +179,8 @@ namespace LorlaVel.VSFramework.OrderProcessing
         [DataMember] public List<EventMembership> EventMemberships { get; set; }
         [DataMember] public List<SubscriberGroupMembership> GroupMemberships { get; set; }
         [DataMember] public List<LoyaltyProgramMembership> ProgramMemberships { get; set; }
+
+        public string GetFullCustomerName() => ((FirstName ?? "") + " " + (LastName ?? "")).Trim();
     }
 
     [DataContract(Namespace = Ns.Value)]
@@ -661,6 +673,7 @@ namespace LorlaVel.VSFramework.OrderProcessing
         [DataMember] public decimal Tax { get; set; }
         [DataMember] public string ReasonCode { get; set; }
         [DataMember] public string ReturnReasonCode { get; set; }
+        [DataMember] public string Comment { get; set; }
         [DataMember] public List<TaxDetail> TaxDetails { get; set; }
     }
 
