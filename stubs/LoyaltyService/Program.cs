@@ -35,8 +35,24 @@ namespace LoyaltyService
             var state = LoyaltyState.Load(seedFile, "http://127.0.0.1:" + port + "/");
             var server = new LoyaltyServer(state);
             server.Start();
-            OrderProcessingHost.Start("http://127.0.0.1:" + (port + 1) + "/");
-            return server;
+            var orderProcessing = OrderProcessingHost.Start("http://127.0.0.1:" + (port + 1) + "/", seedFile);
+            return new Servers(server, orderProcessing);
+        }
+
+        private class Servers : IDisposable
+        {
+            private readonly IDisposable[] _servers;
+
+            public Servers(params IDisposable[] servers)
+            {
+                _servers = servers;
+            }
+
+            public void Dispose()
+            {
+                foreach (var server in _servers)
+                    server.Dispose();
+            }
         }
     }
 }
