@@ -295,7 +295,7 @@ namespace POSConnector.Core.Services
         /// <summary>
         /// Returns every store, with related data chosen by the entity flags.
         /// </summary>
-        Task<IList<Store>> GetAllStoresAsync(Store.Entities associatedEntities, CancellationToken token);
+        Task<IList<Store>> GetAllStoresAsync(Store.Entities associatedEntities, CancellationToken token = default(CancellationToken));
 
         /// <summary>
         /// Converts an external store code into the host's integer store id, for the calls that
