@@ -14,6 +14,7 @@ using LorlaVel.POSConnector.RMS.Dialogs;
 using LorlaVel.POSConnector.RMS.RMSWrappers;
 using lorlaVel.Utilities;
 using LorlaVel.VSFramework.OrderProcessing;
+using Customer = lorlaVel.Connectors.LoyaltyEngine.Customer;
 
 namespace LorlaVel.POSConnector.RMS
 {

@@ -34,6 +34,11 @@ namespace LorlaVel.POSConnector.RMS
         public string LoyaltyReferenceNumber { get; set; }
         public TransactionReturn TransReturn { get; set; }
         /// <summary>
+        /// The loyalty customer the VB hooks loaded for this sale, and the cart token they keep.
+        /// </summary>
+        public LorlaVel.VSFramework.OrderProcessing.Customer LoadedCustomer { get; set; }
+        public string Token { get; set; }
+        /// <summary>
         /// Created lazily on first read, so callers never see null; InitializeCurrent replaces it
         /// with a fresh instance for a new sale.
         /// </summary>

@@ -78,6 +78,14 @@ namespace LorlaVel.POSConnector.RMS
         }
 
         /// <summary>
+        /// The register window as the owner for windows of the loyalty client.
+        /// </summary>
+        public static IWin32Window GetNativeRMSParentWindow()
+        {
+            return GetRMSParentWindow();
+        }
+
+        /// <summary>
         /// Finds the register by window class and caption; both strings must match exactly or no
         /// handle is returned.
         /// </summary>

@@ -15,6 +15,7 @@ using LorlaVel.VSFramework.Base.Wrappers;
 using LorlaVel.VSFramework.OrderProcessing;
 
 using lorlaVel.Connectors.Grid.Customers;
+using ShippingAddress = lorlaVel.Connectors.Grid.Customers.ShippingAddress;
 
 namespace LorlaVel.POSConnector.RMS.Dialogs
 {

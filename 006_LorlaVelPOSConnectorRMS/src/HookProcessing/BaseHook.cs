@@ -137,7 +137,7 @@ namespace LorlaVel.POSConnector.RMS.HookProcessing
       {
         resolver.AccountNumber = accountNumber;
         RMSHelpers.DisplayDialog(resolver);
-        if (resolver.Resolution.Status == CustomerResolution.ResolutionStatus.ResolvedCustomer)
+        if (resolver.Resolution.Status == CustomerResolution.ResolutionStatus.Resolved)
           LoyaltyClient.SetCurrentCustomer(resolver.Resolution.Customer);
         return resolver.Resolution;
       }

@@ -1,5 +1,4 @@
 using lorlaVel.Connectors.LoyaltyEngine;
-using LorlaVel.Connectors.LoyaltyEngine.Internal;
 using LorlaVel.POSConnector.Core;
 using LorlaVel.POSConnector.RMS.RMSWrappers;
 using LorlaVel.VSFramework;
@@ -12,6 +11,7 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Linq;
 using System.Windows.Forms;
+using Customer = lorlaVel.Connectors.LoyaltyEngine.Customer;
 
 namespace LorlaVel.POSConnector.RMS.HookProcessing
 {

@@ -105,7 +105,9 @@ namespace LorlaVel.POSConnector.RMS.RMSWrappers
             AllowViewAllCustomers,
             AllowEmptyTransactions,
             AllowEmployeeDiscounts,
-            AllowAborts
+            AllowAborts,
+            // Name the VB shipping hook uses for the taxing privilege.
+            ChangeTaxFlag = AccessTaxing
         }
         #endregion
     }

@@ -21,7 +21,7 @@ namespace LorlaVel.POSConnector.RMS.RMSWrappers
             return new POSSession(session);
         }
 
-        private POSSession(object session)
+        public POSSession(object session)
             : base(session)
         {
         }

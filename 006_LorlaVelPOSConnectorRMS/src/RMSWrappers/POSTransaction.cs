@@ -26,7 +26,12 @@ namespace LorlaVel.POSConnector.RMS.RMSWrappers
 			ZZReport = 18,
 			BlindClose = 19,
 			AccountAdjustment = 20,
-			FinanceCharge = 21
+			FinanceCharge = 21,
+			// Names the VB hooks use for the same types.
+			Sale = Sales,
+			SalesTransaction = Sales,
+			Order = WorkOrder,
+			Tender = WorkOrder
 		}
 
 		#endregion
@@ -40,7 +45,10 @@ namespace LorlaVel.POSConnector.RMS.RMSWrappers
 			Repost = 2,
 			Void = 3,
 			Order = 4,
-			Hold = 5
+			Hold = 5,
+			// Names the VB hooks use for the same recall types.
+			StoredTransaction = Return,
+			VoidOnlyTransaction = Void
 		}
 
 		#endregion

@@ -4,8 +4,10 @@ using System.Data.SqlClient;
 
 using LorlaVel.VSFramework.Configuration;
 using LorlaVel.VSFramework.Data;
+using LorlaVel.VSFramework.Base.Data;
 using LorlaVel.VSFramework.Mapper;
 using LorlaVel.POSConnector.RMS;
+using LorlaVel.POSConnector.Core;
 
 namespace LorlaVel.POSConnector
 {

@@ -9,6 +9,7 @@ using LorlaVel.VSFramework.Configuration;
 using LorlaVel.VSFramework.Entities;
 using LorlaVel.VSFramework.Data;
 using LorlaVel.VSFramework.Mapper;
+using LorlaVel.POSConnector.Core;
 
 namespace LorlaVel.POSConnector
 {
@@ -170,6 +171,51 @@ namespace LorlaVel.POSConnector
             }
 
             return true;
+        }
+
+        /// <summary>
+        /// The buttons the device profile asks for, each with the caption, handler ProgId and
+        /// image it gets.
+        /// </summary>
+        private static readonly (Func<IDeviceSettings, bool> Wanted, string Caption, string ProgId, string Image)[] _profileButtons =
+        {
+            (d => d.FindCustomerButton, "Find Customer", "FindCustomerHook", "find-customer.gif"),
+            (d => d.CustomerDetailButton, "Customer Details", "CustomerDetailsHook", "view-customer.gif"),
+            (d => d.ClearCustomerButton, "Clear Customer", "ClearCustomerHook", "clear-customer.gif"),
+            (d => d.QuickSignupButton, "Quick Signup", "QuickSignupHook", "quick-signup.gif"),
+            (d => d.QuickEditButton, "Quick Edit", "QuickEditHook", "quick-edit.gif"),
+            (d => d.RecordVisitButton, "Record Visit", "RecordVisitHook", "record-visit.gif"),
+            (d => d.ApplyCouponButton, "Apply Coupon", "ApplyCouponHook", "apply-coupon.gif"),
+            (d => d.CalculateCartButton, "Calculate Discounts", "CalculateDiscountsHook", "preview-discount.gif"),
+            (d => d.LoyaltyTenderButton, "Loyalty Tender", "LoyaltyTenderHook", "loyalty-tender.gif"),
+            (d => d.CardTenderButton, "Gift Card Tender", "GiftCardTenderHook", "gift-card-tender.gif"),
+            (d => d.CardBalanceButton, "Gift Card Balance", "GiftCardBalanceHook", "gift-card-balance.gif"),
+            (d => d.CheckInventoryButton, "Check Inventory", "CheckInventoryHook", "check-inventory.gif"),
+            (d => d.CreateOrdersButton, "Create Order", "CreateOrderHook", "ship-order.gif"),
+            (d => d.TransactionOptionsButton, "Transaction Options", "SalesTransactionOptionsHook", "transaction-options.gif"),
+            (d => d.MultStoreReturnButton, "Multi-Store Return", "MultiStoreReturnHook", "multi-store-return.gif"),
+            (d => d.ConfigureButton != false, "Configure", "ConfigureHook", "configure.gif"),
+        };
+
+        /// <summary>
+        /// Registration handler: replaces this add-on's buttons with the ones the registered
+        /// device's profile asks for.
+        /// </summary>
+        public static void ConfigureButtons(object sender, ConnectorRegisteredEventArgs e)
+        {
+            var settings = e.Client.DeviceSettings;
+            var buttons = new POSButtonConfig(null);
+            string imgFolder = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
+
+            buttons.RemoveLorlavelButtons();
+            int sequenceNumber = buttons.GetNextSequenceNumber();
+            foreach (var button in _profileButtons)
+            {
+                if (!button.Wanted(settings))
+                    continue;
+                buttons.AddButton(sequenceNumber, ButtonType.External, button.Caption, "LorlaVel.RMSComHooks." + button.ProgId, Path.Combine(imgFolder, @"Images\" + button.Image));
+                sequenceNumber++;
+            }
         }
 
         /// <summary>

@@ -7,6 +7,7 @@ using LorlaVel.VSFramework.Configuration;
 using LorlaVel.VSFramework.Data;
 using LorlaVel.VSFramework.Entities;
 using LorlaVel.VSFramework.Mapper;
+using LorlaVel.POSConnector.Core;
 
 namespace LorlaVel.POSConnector
 {
