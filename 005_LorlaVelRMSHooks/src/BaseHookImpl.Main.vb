@@ -1,4 +1,6 @@
+Imports lorlaVel.Utilities
 Imports LorlaVel.POSConnector.Core
+Imports LorlaVel.POSConnector.Core.Extensions
 Imports LorlaVel.POSConnector.RMS
 Imports LorlaVel.POSConnector.RMS.HookProcessing
 
@@ -19,6 +21,13 @@ Partial Public MustInherit Class BaseHookImpl
     End Sub
 
     ''' <summary>
+    ''' For hooks made without a session, on the client of the process.
+    ''' </summary>
+    Protected Sub New()
+        MyBase.New(CompositeRoot.Client, Nothing)
+    End Sub
+
+    ''' <summary>
     ''' The find-customer page takes neither option any more; both flags are passed as False by
     ''' every caller, and the dialog of the base is shown.
     ''' </summary>
@@ -35,12 +44,12 @@ Partial Public MustInherit Class BaseHookImpl
     End Sub
 
     ''' <summary>
-    ''' The chosen customer becomes the loaded customer of the transaction, the client's current
-    ''' customer and the customer of the RMS transaction.
+    ''' The chosen customer becomes the loaded customer of the transaction; its loyalty record
+    ''' becomes the client's current customer and the customer of the RMS transaction.
     ''' </summary>
     Protected Sub CustomerChanged(ByVal sender As Object, ByVal e As CustomerChangedEventArgs)
         GetTransInfo().LoadedCustomer = e.Customer
-        LoyaltyClient.SetCurrentCustomer(e.Customer)
+        LoyaltyClient.SetCurrentCustomer(AsyncHelper.RunSync(Function() e.Customer.ToCustomerAsync(LoyaltyClient)))
         CustomerMapping.SetCustomerToTransaction(Session, LoyaltyClient, LoyaltyClient.CurrentCustomer)
         GetTransInfo().RMSCustomerId = Session.Transaction.Customer.Id
     End Sub

@@ -66,8 +66,8 @@ Partial Public Class PrintReceiptHookImpl
 
         If RMSHelpers.CheckForInvalidDbVersion() Then Return
 
-        If Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.WorkOrder AndAlso
-           Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.Sales Then Return
+        If Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.Order AndAlso
+           Session.Transaction.TransactionType <> POSTransaction.TransactionTypes.SalesTransaction Then Return
 
         Dim transInfo = GetTransInfo()
 

@@ -226,7 +226,7 @@ Public Class ShippingHookImpl
         End If
 
         'Check for sales privilege
-        If Not Me.Session.Cashier.HasPrivilege(POSCashier.Privileges.AccessTaxing) Then
+        If Not Me.Session.Cashier.HasPrivilege(POSCashier.Privileges.ChangeTaxFlag) Then
             ' Shipping turns off tax on order entries, which needs this privilege.
             RMSHelpers.DisplayMessageBox("lorlaVel POS Connector", _
                 "You must have the privilege to set taxing information when shipping an order.", _
