@@ -104,6 +104,11 @@ namespace LorlaVel.POSConnector.RMS
             _channel = channel;
         }
 
+        public void SetToken(string token)
+        {
+            Token = token;
+        }
+
         #endregion
 
         #region Internal Properties
