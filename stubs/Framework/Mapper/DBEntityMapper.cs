@@ -97,13 +97,16 @@ namespace LorlaVel.VSFramework.Mapper
             return Select("WHERE " + ColumnOf(propertyName) + " = @value", value, ColumnOf(_key.Name)).Cast<T>().ToList();
         }
 
-        /// <summary>Inserts the entity when it has no local id yet (and sets it), else updates every column.</summary>
+        /// <summary>
+        /// Inserts the entity when it has no local id yet (and sets it), else updates every column.
+        /// RMS keeps an empty string, not NULL, in its text columns.
+        /// </summary>
         public void Save(object entity)
         {
             var values = new Dictionary<string, object>();
             List<KeyValuePair<PropertyInfo, DbColumnAttribute>> columns = _columns.Where(c => !c.Value.Key).ToList();
             for (int i = 0; i < columns.Count; i++)
-                values["p" + i] = ToDb(columns[i].Key.GetValue(entity));
+                values["p" + i] = ToDb(columns[i].Key.GetValue(entity)) ?? (columns[i].Key.PropertyType == typeof(string) && !columns[i].Value.Internal ? "" : null);
 
             using (DataAccess access = DataConnector.Current.DataAccessFactory.Create())
             {
