@@ -1,6 +1,7 @@
 // Stand-in for the maker's small controls (LorlaVel.Controls.Line3D, Line, NotesListBox, Page,
 // PagePanel, CustomToolStrip, SidebarRenderer), which the repository does not hold: plain WinForms
 // controls that do what their callers use them for.
+using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -50,9 +51,10 @@ namespace LorlaVel.Controls
     {
     }
 
-    /// <summary>Shows one of the Page controls it holds, chosen by index.</summary>
+    /// <summary>Shows one of the Page controls it holds, chosen by the order they were added in.</summary>
     public class PagePanel : Panel
     {
+        private readonly List<Page> _pages = new List<Page>();
         private int _selectedPage;
 
         public int SelectedPage
@@ -61,18 +63,28 @@ namespace LorlaVel.Controls
             set
             {
                 _selectedPage = value;
-                int index = 0;
-                foreach (Control control in Controls)
-                {
-                    if (control is Page)
-                    {
-                        control.Visible = index == value;
-                        if (index == value)
-                            control.BringToFront();
-                        index++;
-                    }
-                }
+                for (int i = 0; i < _pages.Count; i++)
+                    _pages[i].Visible = i == value;
             }
+        }
+
+        protected override void OnControlAdded(ControlEventArgs e)
+        {
+            base.OnControlAdded(e);
+            var page = e.Control as Page;
+            if (page != null && !_pages.Contains(page))
+            {
+                _pages.Add(page);
+                page.Visible = _pages.Count - 1 == _selectedPage;
+            }
+        }
+
+        protected override void OnControlRemoved(ControlEventArgs e)
+        {
+            base.OnControlRemoved(e);
+            var page = e.Control as Page;
+            if (page != null)
+                _pages.Remove(page);
         }
     }
 

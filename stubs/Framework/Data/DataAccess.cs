@@ -63,13 +63,17 @@ namespace LorlaVel.VSFramework.Data
 
         public void Dispose()
         {
-            if (_transaction != null)
+            try
             {
-                _transaction.Rollback();
-                _transaction.Dispose();
-                _transaction = null;
+                if (_transaction != null && !_transaction.IsCompleted)
+                    _transaction.Rollback();
             }
-            _connection.Dispose();
+            finally
+            {
+                _transaction?.Dispose();
+                _transaction = null;
+                _connection.Dispose();
+            }
         }
 
         /// <summary>Rows of a query with named parameters (@name), each as column name to value (DBNull as null).</summary>

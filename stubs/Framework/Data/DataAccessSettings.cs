@@ -81,7 +81,9 @@ namespace LorlaVel.VSFramework.Data
                 Username = userName,
                 Password = password,
                 Timeout = Math.Min(Math.Max(timeout, 1), 1024),
-                CommandTimeout = 60
+                CommandTimeout = 60,
+                // DataAccess keeps its own transaction; none is joined from System.Transactions.
+                Enlist = false
             };
             string host = (server ?? "").Trim();
             int separator = host.LastIndexOfAny(new[] { ',', ':' });
