@@ -65,7 +65,7 @@ namespace LoyaltyService
             // Loyalty engine.
             var le = LoyaltyState.LoyaltyEnginePrefix;
             Add("GET", le, ServiceRoutes.SystemSession, true, c => _state.CreateSession(c.AccessKey));
-            Add("GET", le, ServiceRoutes.SystemDeviceProfile, true, c => _state.DeviceFor(c.AccessKey).Profile);
+            Add("GET", le, ServiceRoutes.SystemDeviceProfile, true, c => _state.ProfileFor(c.AccessKey));
             Add("GET", le, ServiceRoutes.SystemChannels, true, c => _state.Seed.Channels);
             Add("GET", le, ServiceRoutes.SystemCountries, true, c => _state.Seed.Countries);
             Add("GET", le, ServiceRoutes.SystemStates, true, c => _state.Seed.States.Where(s => s.CountryUid == c.Guid(0)).ToList());

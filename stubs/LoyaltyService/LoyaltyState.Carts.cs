@@ -137,6 +137,7 @@ namespace LoyaltyService
                 line.Discount = line.Quantity == 0 ? 0 : Math.Round(lineDiscount[line] / line.Quantity, 3);
                 line.OrderDiscount = line.Quantity == 0 ? 0 : Math.Round(orderDiscount[line] / line.Quantity, 3);
                 line.NetPrice = line.SalePrice - line.Discount - line.OrderDiscount;
+                line.TaxDetails = Seed.TaxRates.Select(t => new CartTaxDetail { TaxCode = t.Code, Amount = Round(left(line) * t.Percent / 100) }).ToList();
             }
 
             foreach (var code in cart.CouponCodes)

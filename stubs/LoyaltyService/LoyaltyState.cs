@@ -56,6 +56,12 @@ namespace LoyaltyService
         public int PointsCost { get; set; }
     }
 
+    public class TaxRate
+    {
+        public string Code { get; set; }
+        public decimal Percent { get; set; }
+    }
+
     public class LoyaltyRules
     {
         public decimal PointsPerUnit { get; set; }
@@ -102,6 +108,10 @@ namespace LoyaltyService
         public List<InventoryLocation> InventoryLocations { get; set; } = new List<InventoryLocation>();
         public List<PriceRule> PriceRules { get; set; } = new List<PriceRule>();
         public List<DiscountRule> DiscountRules { get; set; } = new List<DiscountRule>();
+        /// <summary>
+        /// Taxes on every line's net amount.
+        /// </summary>
+        public List<TaxRate> TaxRates { get; set; } = new List<TaxRate>();
         public LoyaltyRules Loyalty { get; set; } = new LoyaltyRules();
         public List<SeedCustomer> Customers { get; set; } = new List<SeedCustomer>();
         public List<GiftCard> GiftCards { get; set; } = new List<GiftCard>();
@@ -204,6 +214,17 @@ namespace LoyaltyService
             FindCustomer(customerUid).ProductBalances.Where(b => b.RuleUid == ruleUid).Cast<FrequentBuyerProductBalance>().ToList();
 
         // Loyalty engine: system
+
+        /// <summary>
+        /// A profile that names no legacy URL gets this stand-in's order-processing base.
+        /// </summary>
+        public DeviceProfile ProfileFor(string accessKey)
+        {
+            var profile = DeviceFor(accessKey).Profile;
+            if (string.IsNullOrEmpty(profile.LegacyUrl))
+                profile.LegacyUrl = "http://127.0.0.1:" + (new Uri(BaseUrl).Port + 1);
+            return profile;
+        }
 
         public Session CreateSession(string accessKey)
         {

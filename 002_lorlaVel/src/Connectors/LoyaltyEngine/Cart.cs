@@ -66,6 +66,7 @@ namespace lorlaVel.Connectors.LoyaltyEngine
 
 namespace lorlaVel.Connectors.LoyaltyEngine.Entities
 {
+
     /// <summary>
     /// One line of a cart. The POS sends product, quantity and its price; the engine returns the
     /// unit price it applies and the per-unit discounts, line rules first, then the order's share.
@@ -91,5 +92,15 @@ namespace lorlaVel.Connectors.LoyaltyEngine.Entities
         /// The code of the rule that discounted the line.
         /// </summary>
         public string DiscountReasonCode { get; set; }
+        public IList<CartTaxDetail> TaxDetails { get; set; } = new List<CartTaxDetail>();
+    }
+
+    /// <summary>
+    /// One tax on a line, as an amount for the whole line.
+    /// </summary>
+    public class CartTaxDetail
+    {
+        public string TaxCode { get; set; }
+        public decimal Amount { get; set; }
     }
 }

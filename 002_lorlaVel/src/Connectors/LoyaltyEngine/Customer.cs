@@ -18,6 +18,7 @@ namespace lorlaVel.Connectors.LoyaltyEngine
         public string CompanyName { get; set; }
         public string EmailAddress { get; set; }
         public string Phone1 { get; set; }
+        public string LoyaltyCardNumber { get; set; }
         public Address Address { get; set; }
         public string Address1 { get; set; }
         public string Address2 { get; set; }

@@ -25,6 +25,13 @@ namespace lorlaVel.Connectors.LoyaltyEngine
         public string Name { get; set; }
     }
 
+    public class Coupon
+    {
+        public Guid Uid { get; set; }
+        public string Code { get; set; }
+        public string Name { get; set; }
+    }
+
     public class CustomerType
     {
         public string Code { get; set; }
