@@ -33,6 +33,8 @@ namespace LorlaVel.VSFramework.Logging
     {
         private static readonly object Sync = new object();
         private static readonly List<LogEvent> Pending = new List<LogEvent>();
+        /// <summary>Entries kept for the next submit at most; the oldest go first.</summary>
+        private const int MaxPending = 1000;
 
         /// <summary>The folder the log files are written to.</summary>
         public static string LogFolder
@@ -108,6 +110,8 @@ namespace LorlaVel.VSFramework.Logging
                     MessageFormat = LogMessageFormat.Text,
                     Message = message
                 });
+                if (Pending.Count > MaxPending)
+                    Pending.RemoveRange(0, Pending.Count - MaxPending);
             }
             WriteFile(category, message);
         }
