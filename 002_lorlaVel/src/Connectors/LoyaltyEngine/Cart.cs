@@ -66,7 +66,6 @@ namespace lorlaVel.Connectors.LoyaltyEngine
 
 namespace lorlaVel.Connectors.LoyaltyEngine.Entities
 {
-
     /// <summary>
     /// One line of a cart. The POS sends product, quantity and its price; the engine returns the
     /// unit price it applies and the per-unit discounts, line rules first, then the order's share.
