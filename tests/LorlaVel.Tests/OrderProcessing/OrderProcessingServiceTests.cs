@@ -19,9 +19,11 @@ namespace LorlaVel.Tests.OrderProcessing
     public class OrderProcessingServiceTests
     {
         private readonly OrderProcessingService _orders = new OrderProcessingService();
+        private readonly LoyaltyServiceFixture _service;
 
         public OrderProcessingServiceTests(LoyaltyServiceFixture service)
         {
+            _service = service;
             var dir = Path.Combine(Path.GetTempPath(), "lorlavel-op-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
             Environment.SetEnvironmentVariable("LORLAVEL_SETTINGS_DIR", dir);
@@ -88,6 +90,23 @@ namespace LorlaVel.Tests.OrderProcessing
             Assert.Equal(3m, calculation.Info.Discount);
             Assert.Equal(3m, calculation.Transaction.TransactionLines.Single().TransactionDiscount);
             Assert.Contains("OLD5", calculation.Problems.Single().Message);
+        }
+
+        [Fact]
+        public async Task ARegisteredClientReachesTheServiceAtTheAddressItsDeviceProfileGives()
+        {
+            var settings = ConnectorSettings.Current;
+            settings.UseDefaultUrl = true;
+            settings.LoginDomain = LoyaltyServiceFixture.LoginDomain;
+            settings.AccessKey = new lorlaVel.Utilities.EncryptDecrypt().EncryptData(LoyaltyServiceFixture.AccessKey);
+            settings.OverrideDomainUrl = _service.BaseUrl;
+            var client = new LoyaltyClient(settings);
+
+            await client.RegisterAsync();
+            var device = await client.LegacyService.GetCurrentDeviceAsync(CancellationToken.None);
+
+            Assert.Equal("POS1", device.Title);
+            Assert.Equal("Main Street", device.Store.Name);
         }
 
         [Fact]
