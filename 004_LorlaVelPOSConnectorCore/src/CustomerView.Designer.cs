@@ -304,7 +304,7 @@ namespace LorlaVel.POSConnector.Core
 				bar.Controls.AddRange(buttons);
 				page.Controls.Add(bar);
 			}
-			this.views.Pages.Add(page);
+			this.views.Controls.Add(page);
 		}
 	}
 }
