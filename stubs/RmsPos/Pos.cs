@@ -176,7 +176,7 @@ quit";
                 transaction.Tenders.Last(t => t.AmountIn != 0).AmountOut += change;
                 _out.WriteLine("Change: " + Money(change));
             }
-            Store.Save(transaction);
+            Store.Save(transaction, Session.Cashier);
             _out.WriteLine("Transaction " + transaction.TransactionNumber + " saved.");
         }
 

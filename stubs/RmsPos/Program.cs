@@ -12,7 +12,7 @@ namespace RmsPos
             var connection = "Host=127.0.0.1;Port=5432;Username=rms;Password=rms;Database=rms";
             for (var i = 0; i + 1 < args.Length; i++)
                 if (args[i] == "--db") connection = args[i + 1];
-            new Pos(new Store(), Console.Out).Run(Console.In);
+            new Pos(new Database(connection), Console.Out).Run(Console.In);
         }
     }
 }

@@ -162,7 +162,7 @@ namespace RmsPos
         public decimal FullPrice { get; }
         public decimal Discount { get; private set; }
         public decimal CostOfGoods { get; set; }
-        public decimal ExtendedPrice => Price * Quantity;
+        public decimal ExtendedPrice => (Price - Discount) * Quantity;
         public int PriceSource { get; set; } = 1;
         public bool Taxable { get; private set; }
         public ItemTax ItemTax { get; private set; }
@@ -176,7 +176,7 @@ namespace RmsPos
         public void SetQuantityOnOrder(double quantity) { QuantityOnOrder = (decimal)quantity; }
         public void SetPrice(double price) { Price = (decimal)price; }
         public void SetDiscount(double discount) { Discount = (decimal)discount; }
-        public void SetExtendedPrice(double extendedPrice) { Price = Quantity == 0 ? 0 : (decimal)extendedPrice / Quantity; }
+        public void SetExtendedPrice(double extendedPrice) { Price = (Quantity == 0 ? 0 : (decimal)extendedPrice / Quantity) + Discount; }
         public int SetTaxable(bool taxable) { Taxable = taxable; return 0; }
         public void SetItemTax(object itemTax) { ItemTax = (ItemTax)itemTax; }
         public void ClearSalesRep() { SalesRep = new SalesRep(); }

@@ -42,7 +42,7 @@ namespace RmsPos
         public virtual List<Button> LoadButtons() => Buttons.OrderBy(b => b.SequenceNumber).ToList();
 
         /// <summary>Saves the finished transaction: gives it its number and each line its PostID.</summary>
-        public virtual void Save(Transaction transaction)
+        public virtual void Save(Transaction transaction, Cashier cashier)
         {
             Saved.Add(transaction);
             transaction.TransactionNumber = Saved.Count;
