@@ -30,6 +30,7 @@ tender                       open the tender screen: Tender hooks
 pay <tender> <amount>        enter an amount on a tender (description or ID)
 tenderend                    finish tendering: TenderEnd hooks, the transaction is saved
 receipt                      print the receipt: PrintReceipt hooks, then a new transaction
+status                       show the status panel (the page set in POSUser\Display)
 hooks                        list the hook entries
 show                         print the transaction
 quit";
@@ -75,6 +76,7 @@ quit";
                 if (command == "help") { _out.WriteLine(Help); return; }
                 if (command == "hooks") { ListHooks(); return; }
                 if (command == "buttons") { ListButtons(); return; }
+                if (command == "status") { ShowStatus(); return; }
                 if (command == "start") Start();
                 else if (!Started) { _out.WriteLine("POS is not started: type start."); return; }
                 else if (command == "new") NewTransaction();
@@ -216,6 +218,39 @@ quit";
                 _out.WriteLine($"{moment}: {progId} failed: {inner.GetType().Name}: {inner.Message}");
                 return false;
             }
+        }
+
+        object _statusWindow;
+
+        /// <summary>
+        /// The status panel: RMS shows the page named in POSUser\Display and calls its script, which hands
+        /// the values on to the object the page creates. Without a script engine here, this does what the
+        /// page's functions do: SetClientParameter, SetCustomerId, then Refresh (GetStatusHTML).
+        /// </summary>
+        void ShowStatus()
+        {
+            string page;
+            using (var key = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Microsoft\Retail Management System\Store Operations\POSUser\Display"))
+                page = Convert.ToString(key?.GetValue("TransactionWebStatusFilename") ?? "");
+            if (page == "" || !File.Exists(page)) { _out.WriteLine("No status page installed."); return; }
+            if (_statusWindow == null)
+            {
+                var progId = System.Text.RegularExpressions.Regex.Match(File.ReadAllText(page), "ActiveXObject\\(\"([^\"]+)\"\\)").Groups[1].Value;
+                _statusWindow = Microsoft.VisualBasic.Interaction.CreateObject(progId);
+            }
+            var type = _statusWindow.GetType();
+            void Parameter(string name, object value) => type.InvokeMember("SetClientParameter", BindingFlags.InvokeMethod, null, _statusWindow, new[] { name, value });
+            Parameter("totalqty", Session.Transaction.Entries.Sum(e => e.Quantity).ToString(CultureInfo.CurrentCulture));
+            Parameter("registernumber", RegisterNumber().ToString());
+            Parameter("cashiername", Session.Cashier.Name);
+            type.InvokeMember("CustomerId", BindingFlags.SetProperty, null, _statusWindow, new object[] { Session.Transaction.Customer.ID });
+            _out.WriteLine(type.InvokeMember("GetStatusHTML", BindingFlags.InvokeMethod, null, _statusWindow, null));
+        }
+
+        static int RegisterNumber()
+        {
+            using (var key = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Microsoft\Retail Management System\Store Operations\POSUser\Register"))
+                return Convert.ToInt32(key?.GetValue("Number") ?? 0);
         }
 
         void ListHooks()
