@@ -2,7 +2,7 @@ Imports LorlaVel.POSConnector.Core
 
 Public Class HookRoot
     ''' <summary>
-    ''' Created once per AppDomain; ConnectorSettings.Current is read only at first use.
+    ''' The process's one loyalty client (CompositeRoot.Client), shared with 006 and the VB hooks.
     ''' </summary>
-    Public Shared ReadOnly LoyaltyClient As ILoyaltyClient = New LoyaltyClient(ConnectorSettings.Current)
+    Public Shared ReadOnly LoyaltyClient As ILoyaltyClient = LorlaVel.POSConnector.RMS.CompositeRoot.Client
 End Class
