@@ -42,6 +42,6 @@ namespace lorlaVel.Connectors.Grid.Customers
         public string Country { get; set; }
         public string Phone1 { get; set; }
         public string EmailAddress { get; set; }
-        public bool IsPrimary { get; set; }
+        public bool? IsPrimary { get; set; }
     }
 }
