@@ -51,7 +51,6 @@ Partial Public MustInherit Class BaseHookImpl
         GetTransInfo().LoadedCustomer = e.Customer
         LoyaltyClient.SetCurrentCustomer(AsyncHelper.RunSync(Function() e.Customer.ToCustomerAsync(LoyaltyClient)))
         CustomerMapping.SetCustomerToTransaction(Session, LoyaltyClient, LoyaltyClient.CurrentCustomer)
-        GetTransInfo().RMSCustomerId = Session.Transaction.Customer.Id
     End Sub
 
 End Class

@@ -1,0 +1,59 @@
+Imports LorlaVel.POSConnector.RMS
+Imports LorlaVel.Tests
+Imports lorlaVel.Utilities
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The POS buttons for orders: shipping and the return of another store's sale, pressed on the
+''' POS stand-in, which creates each by its ProgId.
+''' </summary>
+<Collection(HookFixture.Collection)>
+Public Class OrderHookTests
+    Private ReadOnly _hooks As HookFixture
+    Private ReadOnly _output As New IO.StringWriter()
+    Private ReadOnly _store As New RmsPos.Store()
+
+    Public Sub New(hooks As HookFixture)
+        _hooks = hooks
+        RMSHelpers.HooksDisabledForDbVersion = False
+        _store.Items.Add(New RmsPos.Item With {.Id = 1, .ItemLookupCode = "MUG", .Description = "Coffee mug", .Price = 12D})
+        _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 1, .Caption = "Shipping", .Command = "LorlaVel.RMSComHooks.ShippingHook"})
+        _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 2, .Caption = "Return", .Command = "LorlaVel.RMSComHooks.MultiStoreReturnHook"})
+        ' The shipping and shipping-tax items the device profile names, in the RMS database.
+        hooks.Db.Scalar("INSERT INTO item (itemlookupcode, description, price, taxable) SELECT 'SHIP', 'Shipping', 0, false WHERE NOT EXISTS (SELECT 1 FROM item WHERE itemlookupcode = 'SHIP')")
+        hooks.Db.Scalar("INSERT INTO item (itemlookupcode, description, price, taxable) SELECT 'SALESTAX', 'Sales tax', 0, false WHERE NOT EXISTS (SELECT 1 FROM item WHERE itemlookupcode = 'SALESTAX')")
+    End Sub
+
+    Private Function StartedPos() As RmsPos.Pos
+        Dim pos = New RmsPos.Pos(_store, _output)
+        pos.Execute("start")
+        Return pos
+    End Function
+
+    <Fact>
+    Public Sub ShippingGoesAheadForALoyaltyCustomerWithItems()
+        Dim client = _hooks.OnlineClient()
+        Dim pos = StartedPos()
+        client.SetCurrentCustomer(AsyncHelper.RunSync(Function() client.LoyaltyService.CustomerResource.GetAsync(New Guid("c0000000-0000-4000-8000-000000000001"))))
+        pos.Execute("item MUG")
+
+        pos.Execute("button Shipping")
+
+        Assert.Contains("Shipping: LorlaVel.RMSComHooks.ShippingHook.Process -> True", _output.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub ShippingWithoutACustomerAsksForOneAndStops()
+        _hooks.OnlineClient().ClearCustomer()
+        Dim pos = StartedPos()
+        pos.Execute("item MUG")
+
+        Using dialogs As New OffThreadDialogs()
+            pos.Execute("button Shipping")
+            Assert.NotNull(dialogs.Closed)
+        End Using
+
+        Assert.Contains("Shipping: LorlaVel.RMSComHooks.ShippingHook.Process -> False", _output.ToString())
+    End Sub
+End Class
