@@ -70,11 +70,13 @@ namespace LorlaVel.POSConnector.RMS
         }
 
         /// <summary>
-        /// If the register window is not found, the handle is IntPtr.Zero.
+        /// Null when the register window is not found, so dialogs and message boxes open without
+        /// an owner (an owner with a zero handle makes MessageBox fail on Mono).
         /// </summary>
         public static IWin32Window GetRMSParentWindow()
         {
-            return new Win32Window(FindRMSParentWindow());
+            IntPtr hwnd = FindRMSParentWindow();
+            return hwnd == IntPtr.Zero ? null : new Win32Window(hwnd);
         }
 
         /// <summary>
