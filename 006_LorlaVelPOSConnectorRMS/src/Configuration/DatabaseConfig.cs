@@ -270,7 +270,8 @@ namespace LorlaVel.POSConnector.RMS.Configuration
         private void TestConnection_Click(object sender, EventArgs e)
         {
             var cnxString = DataAccessSettings.BuildConnectionString(_serverText.Text, _databaseText.Text, _userText.Text, _passwordText.Text, 60);
-            var cnx = new System.Data.SqlClient.SqlConnection(cnxString);
+            // The connection string is the data layer's (PostgreSQL, the RMS database stand-in).
+            var cnx = new Npgsql.NpgsqlConnection(cnxString);
 
             try
             {

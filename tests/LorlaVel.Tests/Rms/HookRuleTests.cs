@@ -5,6 +5,9 @@ using LorlaVel.POSConnector.Core;
 using LorlaVel.POSConnector.RMS;
 using LorlaVel.POSConnector.RMS.Dialogs;
 using LorlaVel.POSConnector.RMS.RMSWrappers;
+using LorlaVel.VSFramework.Entities;
+using LorlaVel.VSFramework.Mapper;
+using lorlaVel.Utilities;
 using Xunit;
 
 namespace LorlaVel.Tests.Rms
@@ -168,6 +171,22 @@ namespace LorlaVel.Tests.Rms
 
             Assert.False(result);
             Assert.Contains("the discounts need 500", alerts.Single());
+        }
+
+        [Fact]
+        public void RegistrationWritesTheButtonsTheDeviceProfileAsksForEachWithItsHandler()
+        {
+            var client = new LoyaltyClient(ConnectorSettings.Current);
+            client.SubscribeToRegisterNotifications(LorlaVel.POSConnector.POSButtonConfig.ConfigureButtons);
+
+            AsyncHelper.RunSync(() => client.RegisterAsync());
+
+            var commands = DBEntityMapper.GetMapper<RMSButton>().GetAll<RMSButton>().Select(b => b.Command.Replace("LorlaVel.RMSComHooks.", "")).ToList();
+            // The seeded profile: the snippet capabilities, card and loyalty tender, calculate cart,
+            // transaction options, and Configure, which the profile leaves unset.
+            Assert.Equal(new[] { "FindCustomerHook", "CustomerDetailsHook", "ClearCustomerHook", "QuickSignupHook", "QuickEditHook", "RecordVisitHook",
+                "ApplyCouponHook", "CalculateDiscountsHook", "LoyaltyTenderHook", "GiftCardTenderHook", "GiftCardBalanceHook", "CreateOrderHook",
+                "SalesTransactionOptionsHook", "ConfigureHook" }, commands);
         }
     }
 }
