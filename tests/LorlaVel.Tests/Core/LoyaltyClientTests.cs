@@ -31,6 +31,20 @@ namespace LorlaVel.Tests.Core
         }
 
         [Fact]
+        public void AnEnabledOfflineClientRegistersBehindTheSplashBeforeAHookGoesOn()
+        {
+            var client = new LoyaltyClient(CoreSettings.Locked(_service));
+
+            var mustStop = client.CheckEnabledAndOnline(null);
+
+            Assert.False(mustStop);
+            Assert.True(client.EnabledAndOnline);
+
+            client.DisableProcessing();
+            Assert.True(client.CheckEnabledAndOnline(null));
+        }
+
+        [Fact]
         public async Task RegistrationWithAnUnknownDomainLeavesTheClientOffline()
         {
             var settings = CoreSettings.Locked(_service);
