@@ -240,15 +240,33 @@ namespace LoyaltyService
         public Customer GetCustomer(Guid uid) => FindCustomer(uid);
 
         /// <summary>
-        /// Saves what a customer's record holds; balances and memberships stay the service's.
+        /// Raised when a client saves a customer through the loyalty engine, so a service that
+        /// keeps the same customers (order processing) can take the edit.
         /// </summary>
+        public event Action<Customer> CustomerSaved;
+
         public CommandResult<Customer> SaveCustomer(SaveCustomerCommand command)
         {
-            var sent = command.Customer ?? throw new ServiceException(HttpStatusCode.BadRequest, "CustomerRequired", "A customer is required.");
+            var stored = UpsertCustomer(command.Customer ?? throw new ServiceException(HttpStatusCode.BadRequest, "CustomerRequired", "A customer is required."));
+            CustomerSaved?.Invoke(stored);
+            return new CommandResult<Customer> { Uid = command.Uid, Entity = stored };
+        }
+
+        /// <summary>
+        /// Stores what a customer's record holds, matched by Uid; balances and memberships stay the
+        /// service's. A new customer keeps the Uid and Id it comes with, or gets new ones. Callers
+        /// outside a request lock this state first.
+        /// </summary>
+        public Customer UpsertCustomer(Customer sent)
+        {
             var stored = sent.Uid == Guid.Empty ? null : Seed.Customers.FirstOrDefault(c => c.Uid == sent.Uid);
             if (stored == null)
             {
-                stored = new SeedCustomer { Uid = sent.Uid == Guid.Empty ? Guid.NewGuid() : sent.Uid, Id = Seed.Customers.Select(c => c.Id).DefaultIfEmpty(0).Max() + 1 };
+                stored = new SeedCustomer
+                {
+                    Uid = sent.Uid == Guid.Empty ? Guid.NewGuid() : sent.Uid,
+                    Id = sent.Id != 0 ? sent.Id : Seed.Customers.Select(c => c.Id).DefaultIfEmpty(0).Max() + 1,
+                };
                 Seed.Customers.Add(stored);
             }
             stored.Code = sent.Code ?? stored.Code;
@@ -257,6 +275,7 @@ namespace LoyaltyService
             stored.CompanyName = sent.CompanyName;
             stored.EmailAddress = sent.EmailAddress;
             stored.Phone1 = sent.Phone1;
+            stored.LoyaltyCardNumber = sent.LoyaltyCardNumber ?? stored.LoyaltyCardNumber;
             stored.Address = sent.Address;
             stored.Address1 = sent.Address1;
             stored.Address2 = sent.Address2;
@@ -265,7 +284,7 @@ namespace LoyaltyService
             stored.PostalCode = sent.PostalCode;
             stored.Country = sent.Country;
             stored.BirthDate = sent.BirthDate;
-            return new CommandResult<Customer> { Uid = command.Uid, Entity = stored };
+            return stored;
         }
 
         // Payments
