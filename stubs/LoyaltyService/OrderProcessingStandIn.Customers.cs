@@ -39,6 +39,8 @@ namespace LoyaltyService
                 copy.ClubMemberships = _state.ClubMemberships.Where(m => m.CustomerId == customer.Id).Select(ClubMembershipWith).ToList();
             if ((entities & Customer.Entities.EventMembership) != 0)
                 copy.EventMemberships = _state.EventMemberships.Where(m => m.CustomerId == customer.Id).Select(EventMembershipWith).ToList();
+            copy.ProgramMemberships = (entities & Customer.Entities.LoyaltyProgramMembership) != 0
+                ? copy.ProgramMemberships ?? new List<LoyaltyProgramMembership>() : null;
             return copy;
         }
 
@@ -114,11 +116,14 @@ namespace LoyaltyService
                 stored.Id = _state.NextId();
                 if (stored.Uid == Guid.Empty) stored.Uid = Guid.NewGuid();
                 if (string.IsNullOrWhiteSpace(stored.AccountNumber)) stored.AccountNumber = "C" + stored.Id;
+                stored.ProgramMemberships = null;
                 Data.Customers.Add(stored);
             }
             else
             {
+                // Program memberships are the service's own; a save doesn't change them.
                 stored.Uid = existing.Uid;
+                stored.ProgramMemberships = existing.ProgramMemberships;
                 Data.Customers[Data.Customers.IndexOf(existing)] = stored;
             }
             return stored;
