@@ -38,6 +38,8 @@ Public Class InitializeTransactionHookImpl
 					Connector.Initialize()
 
 					ConnectorSettings.Initialize("POS Connector for RMS v" & System.Reflection.Assembly.GetExecutingAssembly().GetName().Version.ToString())
+					' The client of the process was made before; it goes on with the settings just loaded.
+					LoyaltyClient.UpdateSettings(ConnectorSettings.Current)
 					Application.EnableVisualStyles()
 					Application.SetCompatibleTextRenderingDefault(False)
 				Catch ex As Exception

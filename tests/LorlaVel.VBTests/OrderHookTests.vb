@@ -3,6 +3,7 @@ Imports LorlaVel.Tests
 Imports lorlaVel.Utilities
 Imports System.Windows.Forms
 Imports Xunit
+Imports Legacy = LorlaVel.VSFramework.OrderProcessing
 
 ''' <summary>
 ''' The POS buttons for orders: shipping and the return of another store's sale, pressed on the
@@ -55,5 +56,36 @@ Public Class OrderHookTests
         End Using
 
         Assert.Contains("Shipping: LorlaVel.RMSComHooks.ShippingHook.Process -> False", _output.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub MultiStoreReturnRebuildsAnotherStoresSaleAsAReturn()
+        Dim client = _hooks.OnlineClient()
+        ' A sale at the Harbor store (S002) of customer 1001, as that store's POS submitted it.
+        Dim sale = client.LegacyService.SubmitTransactionWithBalances(New Legacy.Transaction With {
+            .StoreId = 2, .ExternalKey = "H-7001", .CustomerId = 1,
+            .TransactionLines = New List(Of Legacy.TransactionLine) From {
+                New Legacy.TransactionLine With {.LookupCode = "MUG", .Description = "Coffee mug", .Price = 12D, .Quantity = 2, .ExternalKey = "1", .TaxDetails = New List(Of Legacy.TaxDetail)}}},
+            Nothing, False, False, False)
+        Assert.NotNull(sale.Value)
+        Dim pos = StartedPos()
+
+        Using driver = New FormDriver().Then(Of MultiStoreReturn)(
+            Sub(f)
+                Dim grid = FormDriver.Find(Of DataGridView)(f, "gridEntries")
+                AddHandler grid.RowsAdded, Sub() f.BeginInvoke(New MethodInvoker(Sub() FormDriver.Find(Of Button)(f, "createReturnButton").PerformClick()))
+                FormDriver.Find(Of TextBox)(f, "storeCodeText").Text = "S002"
+                FormDriver.Find(Of TextBox)(f, "transactionText").Text = "H-7001"
+                FormDriver.Find(Of Button)(f, "getTransactionButton").PerformClick()
+            End Sub)
+            pos.Execute("button Return")
+            Assert.True(driver.Done)
+        End Using
+
+        Assert.Contains("Return: LorlaVel.RMSComHooks.MultiStoreReturnHook.Process -> True", _output.ToString())
+        Dim entry = pos.Session.Transaction.Entries.Cast(Of RmsPos.Entry)().Single()
+        Assert.Equal("MUG", entry.Item.ItemLookupCode)
+        Assert.Equal(-2D, entry.QuantityPurchased)
+        Assert.Equal(sale.Value.Uid, POSTransInfo.Current.TransReturn.Uid)
     End Sub
 End Class
