@@ -73,7 +73,6 @@ namespace LorlaVel.Controls
         private readonly Button _next = new Button { Text = "&Next >", Size = new Size(75, 23), Anchor = AnchorStyles.Top | AnchorStyles.Right };
         private readonly Button _cancel = new Button { Text = "Cancel", Size = new Size(75, 23), Anchor = AnchorStyles.Top | AnchorStyles.Right };
         private WizardPage _selected;
-        private string _nextText;
 
         public Wizard()
         {
@@ -117,10 +116,11 @@ namespace LorlaVel.Controls
             set { _next.Enabled = value; }
         }
 
+        /// <summary>The Next button's text until another page is shown.</summary>
         public string NextText
         {
             get { return _next.Text; }
-            set { _nextText = value; _next.Text = value; }
+            set { _next.Text = value; }
         }
 
         public WizardPage SelectedPage
@@ -178,7 +178,7 @@ namespace LorlaVel.Controls
             _description.Text = page.Description;
             _next.Text = page.Style == WizardPageStyle.Finish || Pages.IndexOf(page) == Pages.Count - 1
                 ? "&Finish"
-                : _nextText ?? "&Next >";
+                : "&Next >";
             EnterPage?.Invoke(this, new EnterPageEventArgs(Pages.IndexOf(page)));
         }
 
