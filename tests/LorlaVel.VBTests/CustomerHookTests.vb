@@ -19,7 +19,7 @@ Public Class CustomerHookTests
 
     Public Sub New(hooks As HookFixture)
         _hooks = hooks
-        RMSHelpers.HooksDisabledForDbVersion = False
+        hooks.BeforeEachTest()
         hooks.OnlineClient().ClearCustomer()
         Dim store As New RmsPos.Store()
         store.Customers.Add(New RmsPos.Customer With {.ID = 1, .AccountNumber = "1001"})
@@ -104,5 +104,7 @@ Public Class CustomerHookTests
             _pos.Execute("button QuickEditHook")
             Assert.Empty(driver.Seen)
         End Using
+
+        Assert.Contains("QuickEditHook: LorlaVel.RMSComHooks.QuickEditHook.Process -> True", _output.ToString())
     End Sub
 End Class

@@ -45,6 +45,18 @@ Public Class HookFixture
         current.Save()
     End Sub
 
+    ''' <summary>
+    ''' Before each test: valid database settings, hooks enabled, and the core hook entries that
+    ''' HookInstall writes.
+    ''' </summary>
+    Public Sub BeforeEachTest()
+        SetDatabaseSettings()
+        LorlaVel.POSConnector.RMS.RMSHelpers.HooksDisabledForDbVersion = False
+        Call New LorlaVel.RMSHooks.HookAdmin(AddressOf _log.Add).SetCoreHooks()
+    End Sub
+
+    Private ReadOnly _log As New List(Of String)
+
     Public ReadOnly Property Client As ILoyaltyClient
         Get
             Return LorlaVel.POSConnector.RMS.CompositeRoot.Client

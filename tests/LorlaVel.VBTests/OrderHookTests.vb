@@ -17,7 +17,7 @@ Public Class OrderHookTests
 
     Public Sub New(hooks As HookFixture)
         _hooks = hooks
-        RMSHelpers.HooksDisabledForDbVersion = False
+        hooks.BeforeEachTest()
         _store.Items.Add(New RmsPos.Item With {.Id = 1, .ItemLookupCode = "MUG", .Description = "Coffee mug", .Price = 12D})
         _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 1, .Caption = "Shipping", .Command = "LorlaVel.RMSComHooks.ShippingHook"})
         _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 2, .Caption = "Return", .Command = "LorlaVel.RMSComHooks.MultiStoreReturnHook"})

@@ -13,6 +13,7 @@ Public Class StatusWindowTests
 
     Public Sub New(hooks As HookFixture)
         _hooks = hooks
+        hooks.BeforeEachTest()
         POSTransInfo.InitializeCurrent()
     End Sub
 

@@ -17,13 +17,10 @@ Imports Xunit
 Public Class TransactionHookTests
     Private ReadOnly _hooks As HookFixture
     Private ReadOnly _output As New IO.StringWriter()
-    Private ReadOnly _log As New List(Of String)
 
     Public Sub New(hooks As HookFixture)
         _hooks = hooks
-        HookFixture.SetDatabaseSettings()
-        RMSHelpers.HooksDisabledForDbVersion = False
-        Call New HookAdmin(AddressOf _log.Add).SetCoreHooks()
+        hooks.BeforeEachTest()
     End Sub
 
     Private Function NewPos(Optional store As RmsPos.Store = Nothing) As RmsPos.Pos
