@@ -12,12 +12,16 @@ namespace LoyaltyService
     {
         /// <summary>
         /// Starts the service at baseUrl + "WS14/OrderProcessing.svc", seeded from the "OrderProcessing"
-        /// and "Devices" sections of the seed file; disposing the result stops it.
+        /// and "Devices" sections of the seed file, sharing its customers with the loyalty engine's state when
+        /// given; disposing the result stops it.
         /// </summary>
-        public static IDisposable Start(string baseUrl, string seedFile = null)
+        public static IDisposable Start(string baseUrl, string seedFile = null, LoyaltyState loyalty = null)
         {
             var address = new Uri(new Uri(baseUrl), "WS14/OrderProcessing.svc");
-            var host = new ServiceHost(new OrderProcessingStandIn(OrderProcessingState.Load(seedFile)), address);
+            var service = new OrderProcessingStandIn(OrderProcessingState.Load(seedFile));
+            if (loyalty != null)
+                service.ShareCustomersWith(loyalty);
+            var host = new ServiceHost(service, address);
             var binding = new BasicHttpBinding { MaxReceivedMessageSize = int.MaxValue };
             host.AddServiceEndpoint(typeof(IOrderProcessing), binding, "");
             host.Open();

@@ -133,7 +133,9 @@ namespace LoyaltyService
         {
             var reports = new List<ProblemReport>();
             problems = reports;
-            return Do(clientKey, d => CustomerWith(StoreCustomer(customer, reports), Customer.Entities.None));
+            var saved = Do(clientKey, d => CustomerWith(StoreCustomer(customer, reports), Customer.Entities.None));
+            ToEngine(saved);
+            return saved;
         }
 
         public Customer QuickSignup(string clientKey, Customer searchCustomer, string cashierCode, CustomerSignupPoints signupSource, Customer.Entities associatedEntities,
@@ -141,7 +143,7 @@ namespace LoyaltyService
         {
             var reports = new List<ProblemReport>();
             problems = reports;
-            return Do(clientKey, d =>
+            var signedUp = Do(clientKey, d =>
             {
                 // A customer already known by account number or email address is signed up again rather than twice.
                 var customer = FindCustomer(searchCustomer?.AccountNumber) ?? FindCustomer(searchCustomer?.EmailAddress) ?? StoreCustomer(searchCustomer, reports);
@@ -155,6 +157,8 @@ namespace LoyaltyService
                 }
                 return CustomerWith(customer, associatedEntities);
             });
+            ToEngine(signedUp);
+            return signedUp;
         }
 
         public bool CustomerAgeVerified(string clientKey, int customerId, Customer.AgeVerificationMethod method, string verifiedBy, DateTime? verificationDate, out List<ProblemReport> problems)

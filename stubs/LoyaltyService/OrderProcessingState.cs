@@ -165,6 +165,13 @@ namespace LoyaltyService
 
         public int NextId() => _nextId++;
 
+        /// <summary>Keeps an id given elsewhere from being handed out again.</summary>
+        public int Reserve(int id)
+        {
+            _nextId = Math.Max(_nextId, id + 1);
+            return id;
+        }
+
         /// <summary>A deep copy, so what is stored and what is sent never share objects.</summary>
         public static T Copy<T>(T value) where T : class
         {

@@ -35,7 +35,7 @@ namespace LoyaltyService
             var state = LoyaltyState.Load(seedFile, "http://127.0.0.1:" + port + "/");
             var server = new LoyaltyServer(state);
             server.Start();
-            var orderProcessing = OrderProcessingHost.Start("http://127.0.0.1:" + (port + 1) + "/", seedFile);
+            var orderProcessing = OrderProcessingHost.Start("http://127.0.0.1:" + (port + 1) + "/", seedFile, state);
             return new Servers(server, orderProcessing);
         }
 
