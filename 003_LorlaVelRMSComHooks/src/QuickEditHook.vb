@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports LorlaVel.RMSHooks
 Imports System.Runtime.InteropServices
 
 ''' <summary>
@@ -10,7 +11,6 @@ ComVisible(True), _
 ProgId("LorlaVel.RMSComHooks.QuickEditHook")> _
    Public Class QuickEditHook
     Public Function Process(session As Object) As Boolean
-        Dim args As Object() = New Object() {session}
-        Return RMSHookAssembly.GetConnectorAssembly().CreateInstance("LorlaVel.POSConnector.RMS.HookProcessing.QuickEditHook", False, BindingFlags.CreateInstance, Nothing, args, Nothing, Nothing).Process
+        Return New QuickEditHookImpl(session).Process()
     End Function
 End Class

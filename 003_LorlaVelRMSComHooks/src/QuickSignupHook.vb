@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports LorlaVel.RMSHooks
 Imports System.Runtime.InteropServices
 
 <Guid("B12E988E-F629-436c-B4EC-813D295281A4"), _
@@ -7,9 +8,6 @@ ProgId("LorlaVel.RMSComHooks.QuickSignupHook")> _
    Public Class QuickSignupHook
     Private session As Object
     Public Function Process(session As Object) As Boolean
-        Dim args As Object() = New Object() {session}
-        ' The type name is matched case-sensitively because ignoreCase is False, so a renamed
-        ' handler class fails only at run time.
-        Return RMSHookAssembly.GetConnectorAssembly().CreateInstance("LorlaVel.POSConnector.RMS.HookProcessing.QuickSignupHook", False, BindingFlags.CreateInstance, Nothing, args, Nothing, Nothing).Process
+        Return New QuickSignupHookImpl(session).Process()
     End Function
 End Class

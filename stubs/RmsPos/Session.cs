@@ -120,7 +120,7 @@ namespace RmsPos
         {
             var item = _store.LoadItem(itemID, lookupCode);
             if (item == null) return null;
-            var entry = new Entry(item, "E" + (++_nextKey), quantityPurchased, quantityOnOrder, price == 0 ? item.Price : price);
+            var entry = new Entry(item, (++_nextKey).ToString(), quantityPurchased, quantityOnOrder, price == 0 ? item.Price : price);
             _entries.Add(entry);
             return entry;
         }
