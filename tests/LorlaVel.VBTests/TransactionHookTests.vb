@@ -90,9 +90,7 @@ Public Class TransactionHookTests
     <Fact>
     Public Sub PrintReceiptCommitsTheCartAndFillsThePointsCurrencyAndMessageVariables()
         Dim client = _hooks.OnlineClient()
-        Dim store As New RmsPos.Store()
-        store.Items.Add(New RmsPos.Item With {.Id = 1, .ItemLookupCode = "TEA", .Description = "Tea", .Price = 10D})
-        Dim pos = NewPos(store)
+        Dim pos = NewPos(New RmsPos.Database(_hooks.Db.ConnectionString))
         pos.Execute("start")
         pos.Execute("item TEA 2")
         ' The loyalty side of the sale as the tender hook leaves it: the customer on the client and
@@ -102,17 +100,20 @@ Public Class TransactionHookTests
         AsyncHelper.RunSync(Function() client.LoyaltyService.CartResource.CalculateAsync(New CalculateCartCommand With {
             .Uid = Guid.NewGuid(),
             .Cart = New Cart With {.Uid = client.CurrentCartUid, .ChannelCode = "STORE", .Customer = customer,
-                                   .Lines = New List(Of CartLine) From {New CartLine With {.ExternalKey = "1", .ProductCode = "TEA", .Quantity = 2, .Price = 10D}}}}))
-        pos.Execute("pay Cash 20")
+                                   .Lines = New List(Of CartLine) From {New CartLine With {.ExternalKey = "1", .ProductCode = "TEA", .Quantity = 2, .Price = 6.5D}}}}))
+        POSTransInfo.Current.LoyaltyReferenceNumber = "LV-REF-1"
+        pos.Execute("pay Cash 13")
         pos.Execute("tenderend")
+        Dim transactionNumber = pos.Session.Transaction.TransactionNumber
 
         pos.Execute("receipt")
 
         Dim after = AsyncHelper.RunSync(Function() client.LoyaltyService.CustomerResource.GetAsync(customer.Uid))
-        Assert.NotEqual(customer.CurrentLoyaltyPoints, after.CurrentLoyaltyPoints)
+        Assert.True(customer.CurrentLoyaltyPoints <> after.CurrentLoyaltyPoints, _output.ToString())
         Assert.Equal(after.CurrentLoyaltyPoints & " Points", pos.Session(1))
         Assert.EndsWith(" Reward Dollars", CStr(pos.Session(2)))
         Assert.NotNull(pos.Session(3))
+        Assert.Equal("LV-REF-1", _hooks.Db.Scalar("SELECT lorlavelreferencenumber FROM ""transaction"" WHERE transactionnumber = " & transactionNumber))
     End Sub
 
     <Fact>
