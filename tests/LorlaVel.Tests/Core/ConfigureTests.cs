@@ -58,6 +58,7 @@ namespace LorlaVel.Tests.Core
         [Fact]
         public void LockingTheDeviceSavesTheEncryptedAccessKeyAndRegisters()
         {
+            using var ui = new UiContext();
             var settings = CoreSettings.Fresh();
             settings.OverrideDomainUrl = _service.BaseUrl;
             settings.Save();
@@ -89,6 +90,7 @@ namespace LorlaVel.Tests.Core
         [Fact]
         public void DisablingIsKeptInTheSettingsForTheNextClient()
         {
+            using var ui = new UiContext();
             var client = new LoyaltyClient(CoreSettings.Locked(_service));
 
             using (var form = new ConfigurationForm(client))

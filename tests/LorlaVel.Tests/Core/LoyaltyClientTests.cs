@@ -21,7 +21,7 @@ namespace LorlaVel.Tests.Core
             ILoyaltyClient registered = null;
             client.SubscribeToRegisterNotifications((s, e) => registered = e.Client);
 
-            await client.RegisterAsync();
+            await Task.Run(() => client.RegisterAsync());
 
             Assert.True(client.EnabledAndOnline);
             Assert.Same(client, registered);
@@ -33,6 +33,7 @@ namespace LorlaVel.Tests.Core
         [Fact]
         public void AnEnabledOfflineClientRegistersBehindTheSplashBeforeAHookGoesOn()
         {
+            using var ui = new UiContext();
             var client = new LoyaltyClient(CoreSettings.Locked(_service));
 
             var mustStop = client.CheckEnabledAndOnline(null);
@@ -52,7 +53,7 @@ namespace LorlaVel.Tests.Core
             var client = new LoyaltyClient(settings);
             string status = null;
 
-            await client.RegisterAsync(status: s => status = s);
+            await Task.Run(() => client.RegisterAsync(status: s => status = s));
 
             Assert.True(client.Enabled);
             Assert.False(client.Online);
@@ -65,7 +66,7 @@ namespace LorlaVel.Tests.Core
             var settings = CoreSettings.Locked(_service);
             settings.LocalEngineUrl = _service.BaseUrl + "le/";
             var withLocal = new LoyaltyClient(settings);
-            await withLocal.RegisterAsync();
+            await Task.Run(() => withLocal.RegisterAsync());
 
             withLocal.FailOver();
 
@@ -75,7 +76,7 @@ namespace LorlaVel.Tests.Core
 
             settings.LocalEngineUrl = null;
             var cloudOnly = new LoyaltyClient(settings);
-            await cloudOnly.RegisterAsync();
+            await Task.Run(() => cloudOnly.RegisterAsync());
             var cart = cloudOnly.CurrentCartUid;
 
             cloudOnly.FailOver();

@@ -1,0 +1,75 @@
+using System;
+using System.Diagnostics;
+using System.Linq;
+using System.Threading;
+using System.Threading.Tasks;
+using System.Windows.Forms;
+using LorlaVel.POSConnector.Core;
+using LorlaVel.VSFramework.OrderProcessing;
+using Xunit;
+
+namespace LorlaVel.Tests.Core
+{
+    /// <summary>
+    /// Job 6: the customer view shows a customer from the legacy service of the stand-in, and a
+    /// note added there reaches the service.
+    /// </summary>
+    [Collection(LoyaltyServiceFixture.Collection)]
+    public class CustomerViewTests
+    {
+        readonly LoyaltyServiceFixture _service;
+
+        public CustomerViewTests(LoyaltyServiceFixture service)
+        {
+            _service = service;
+        }
+
+        static void Pump(Func<bool> done)
+        {
+            var watch = Stopwatch.StartNew();
+            while (!done() && watch.Elapsed < TimeSpan.FromSeconds(20))
+            {
+                Application.DoEvents();
+                Thread.Sleep(10);
+            }
+        }
+
+        [Fact]
+        public void ShowsTheCustomerAndAddsANote()
+        {
+            using var ui = new UiContext();
+            var client = new LoyaltyClient(CoreSettings.Locked(_service));
+            Task.Run(() => client.RegisterAsync()).Wait();
+            var note = "Called about the tasting " + Guid.NewGuid().ToString("N");
+
+            using (var view = new CustomerView(client) { AccountNumber = "1001", CashierCode = "1" })
+            using (var driver = new FormDriver().Then<EditNote>(f =>
+                   {
+                       FormDriver.Find<TextBox>(f, "titleText").Text = "Phone";
+                       FormDriver.Find<TextBox>(f, "messageText").Text = note;
+                       f.OkButton.PerformClick();
+                   }))
+            {
+                view.Show();
+                // The coupons are the last of the customer's lists to load.
+                var coupons = FormDriver.Find<DataGridView>(view, "couponGrid");
+                Pump(() => coupons.Rows.Count > 0);
+
+                Assert.Equal("1001", FormDriver.Find<Label>(view, "accountNumberValueLabel").Text);
+                Assert.Equal("ada@example.com", FormDriver.Find<Label>(view, "emailAddressValueLabel").Text);
+                Assert.Equal("12 Main St", FormDriver.Find<Label>(view, "address1ValueLabel").Text);
+                Assert.Equal("SAVE10", coupons.Rows[0].Cells[1].Value);
+
+                var notes = FormDriver.Find<ListBox>(view, "notesListBox");
+                ((ToolStrip)FormDriver.Find<Control>(view, "tsMenu")).Items["notesButton"].PerformClick();
+                FormDriver.Find<Button>(view, "addNoteButton").PerformClick();
+                Pump(() => notes.Items.Count > 1);
+                Assert.True(driver.Done);
+                Assert.Equal(note, ((CustomerNote)notes.Items[0]).Message);
+            }
+
+            var saved = Task.Run(() => client.LegacyService.LoadCustomerByAccountNumberAsync("1001", Customer.Entities.CustomerNote, CancellationToken.None)).Result;
+            Assert.Contains(saved.Notes, n => n.Message == note && n.Title == "Phone");
+        }
+    }
+}
