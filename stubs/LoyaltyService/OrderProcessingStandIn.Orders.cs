@@ -362,6 +362,11 @@ namespace LoyaltyService
                 stored.Created = stored.Created ?? DateTime.Now;
                 stored.StoreId = stored.StoreId != 0 ? stored.StoreId : device.StoreId;
                 stored.Store = null;
+                foreach (var line in stored.TransactionLines ?? new List<TransactionLine>())
+                {
+                    if (line.Id == 0) line.Id = _state.NextId();
+                    if (line.Uid == Guid.Empty) line.Uid = Guid.NewGuid();
+                }
                 if (customer != null)
                 {
                     stored.CustomerId = customer.Id;
@@ -566,7 +571,7 @@ namespace LoyaltyService
                 LocationId = p.LocationId,
                 Prices = Data.ShippingServices.Select(s => new ShippingPrice
                 {
-                    ShippingService = new ShippingService { Name = s.Name, ShippingCarrier = s.ShippingCarrier },
+                    ShippingService = new ShippingService { Name = s.Name, ShippingCarrier = new ShippingCarrier { Name = s.ShippingCarrier } },
                     ShippingCharge = s.BaseCharge + s.ChargePerUnit * units
                 }).ToList()
             }).ToList();

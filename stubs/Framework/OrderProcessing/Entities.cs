@@ -612,10 +612,16 @@ namespace LorlaVel.VSFramework.OrderProcessing
     }
 
     [DataContract(Namespace = Ns.Value)]
+    public class ShippingCarrier
+    {
+        [DataMember] public string Name { get; set; }
+    }
+
+    [DataContract(Namespace = Ns.Value)]
     public class ShippingService
     {
         [DataMember] public string Name { get; set; }
-        [DataMember] public string ShippingCarrier { get; set; }
+        [DataMember] public ShippingCarrier ShippingCarrier { get; set; }
     }
 
     [DataContract(Namespace = Ns.Value)]
@@ -663,6 +669,7 @@ namespace LorlaVel.VSFramework.OrderProcessing
     public class TransactionLine
     {
         [DataMember] public int Id { get; set; }
+        [DataMember] public Guid Uid { get; set; }
         [DataMember] public string LookupCode { get; set; }
         [DataMember] public string Description { get; set; }
         [DataMember] public string ExternalKey { get; set; }
