@@ -1,3 +1,4 @@
+using System;
 using System.Linq;
 using System.Windows.Forms;
 using LorlaVel.POSConnector.Core;
@@ -15,8 +16,9 @@ namespace LorlaVel.Tests.Rms
     /// stand-in; the dialogs are driven as the cashier would.
     /// </summary>
     [Collection(Till.Collection)]
-    public class HookJobTests
+    public class HookJobTests : IDisposable
     {
+        readonly LorlaVel.Tests.Core.UiContext _ui = new LorlaVel.Tests.Core.UiContext();
         readonly LoyaltyServiceFixture _service;
         readonly ILoyaltyClient _client;
         readonly RmsPos.Session _session;
@@ -26,6 +28,12 @@ namespace LorlaVel.Tests.Rms
             _service = service;
             _client = Till.Client(service);
             _session = new RmsPos.Session(Till.Store());
+        }
+
+        public void Dispose()
+        {
+            Till.Reset(_client);
+            _ui.Dispose();
         }
 
         [Fact]

@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
@@ -18,8 +19,9 @@ namespace LorlaVel.Tests.Rms
     /// loyalty service won't approve.
     /// </summary>
     [Collection(Till.Collection)]
-    public class HookRuleTests
+    public class HookRuleTests : IDisposable
     {
+        readonly LorlaVel.Tests.Core.UiContext _ui = new LorlaVel.Tests.Core.UiContext();
         readonly LoyaltyServiceFixture _service;
         readonly ILoyaltyClient _client;
         readonly RmsPos.Store _store;
@@ -31,6 +33,12 @@ namespace LorlaVel.Tests.Rms
             _client = Till.Client(service);
             _store = Till.Store();
             _session = new RmsPos.Session(_store);
+        }
+
+        public void Dispose()
+        {
+            Till.Reset(_client);
+            _ui.Dispose();
         }
 
         void OnTransaction(string accountNumber)

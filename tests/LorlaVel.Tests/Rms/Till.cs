@@ -30,9 +30,6 @@ namespace LorlaVel.Tests.Rms
         /// </summary>
         public static ILoyaltyClient Client(LoyaltyServiceFixture service)
         {
-            // With the loyalty stand-in started in the same collection, the first DataAccess after
-            // the database fixture's reset finds its pooled connection still in a transaction.
-            Npgsql.NpgsqlConnection.ClearAllPools();
             ConnectorSettings.Initialize("RMS hook tests");
             var settings = ConnectorSettings.Current;
             settings.LoginDomain = LoyaltyServiceFixture.LoginDomain;
@@ -46,6 +43,13 @@ namespace LorlaVel.Tests.Rms
             client.ClearCustomer();
             POSTransInfo.InitializeCurrent();
             return client;
+        }
+
+        /// <summary>Leaves no sale behind: the client's customer and cart, and the sale's details.</summary>
+        public static void Reset(ILoyaltyClient client)
+        {
+            client.ClearCustomer();
+            POSTransInfo.InitializeCurrent();
         }
 
         public static RmsPos.Store Store()
