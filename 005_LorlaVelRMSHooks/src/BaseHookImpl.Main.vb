@@ -28,8 +28,8 @@ Partial Public MustInherit Class BaseHookImpl
     End Sub
 
     ''' <summary>
-    ''' The find-customer page takes neither option any more; both flags are passed as False by
-    ''' every caller, and the dialog of the base is shown.
+    ''' The form the VB hooks call with two flags; every caller passes False for both, which is
+    ''' the find-customer dialog of the base.
     ''' </summary>
     Protected Overloads Function ShowFindCustomer(ByVal showCustomerView As Boolean, ByVal requireCustomer As Boolean) As DialogResult
         Return ShowFindCustomer()
