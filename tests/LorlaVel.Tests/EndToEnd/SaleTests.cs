@@ -96,11 +96,11 @@ namespace LorlaVel.Tests.EndToEnd
             Assert.Contains("Find Customer: LorlaVel.RMSComHooks.FindCustomerHook", Type("buttons"));
 
             Type("new");
-            Type("customer 1001");
+            Type("customer 1002");
             Type("item TEA 2");
             _dialogs.Then("DiscountForm", f => Till.Click(f, "btnOK"));
             Assert.Contains("Tender: LorlaVel.RMSComHooks.TenderHook.Process -> True", Type("tender"));
-            Assert.Equal("1001", CompositeRoot.Client.CurrentCustomer?.Code);
+            Assert.Equal("1002", CompositeRoot.Client.CurrentCustomer?.Code);
 
             Type("pay Cash " + _pos.Session.Transaction.TotalDue.ToString(System.Globalization.CultureInfo.InvariantCulture));
             Assert.Contains("saved", Type("tenderend"));
