@@ -182,6 +182,35 @@ namespace LorlaVel.Tests.Rms
         }
 
         [Fact]
+        public void ACouponAppliedOnTheDiscountsCalculatesTheCartAgainBeforeItIsWritten()
+        {
+            var book = Till.Ring(_session, "BOOK", 1m);
+            string before = null, after = null;
+
+            using (new Cashier()
+                .Then<DiscountForm>(f =>
+                {
+                    before = FormDriver.Find<TextBox>(f, "tbDiscount").Text;
+                    Till.ClickLater(f, "btnApplyCoupon");
+                })
+                .Then<ApplyCoupons>(f =>
+                {
+                    Till.Type(f, "txtCouponCode", "SAVE5");
+                    Till.Click(f, "btnApply");
+                })
+                .Then<DiscountForm>(f =>
+                {
+                    after = FormDriver.Find<TextBox>(f, "tbDiscount").Text;
+                    Till.Click(f, "btnOK");
+                }))
+                Assert.False(Till.Press("CalculateDiscountsHook", _session));
+
+            Assert.DoesNotContain("$5 off $50", before);
+            Assert.Contains("$5 off $50", after);
+            Assert.Equal(5m, book.Discount);
+        }
+
+        [Fact]
         public void RegistrationWritesTheButtonsTheDeviceProfileAsksForEachWithItsHandler()
         {
             var client = new LoyaltyClient(ConnectorSettings.Current);
