@@ -20,7 +20,8 @@ Public Class StatusWindowTests
     <Fact>
     Public Sub ShowsTheRegisterValuesAndTheLoyaltyCustomer()
         Dim client = _hooks.OnlineClient()
-        client.SetCurrentCustomer(AsyncHelper.RunSync(Function() client.LoyaltyService.CustomerResource.GetAsync(New Guid("c0000000-0000-4000-8000-000000000001"))))
+        Dim ada = AsyncHelper.RunSync(Function() client.LoyaltyService.CustomerResource.GetAsync(New Guid("c0000000-0000-4000-8000-000000000001")))
+        client.SetCurrentCustomer(ada)
         POSTransInfo.Current.RMSCustomerId = 7
         Dim window As New GARLAVEXStatusWindowImpl()
 
@@ -32,7 +33,7 @@ Public Class StatusWindowTests
         Assert.Contains("Pat Cashier", html)
         Assert.Contains(">3<", html)
         Assert.Contains("Ada", html)
-        Assert.Contains("750", html)
+        Assert.Contains(">" & ada.CurrentLoyaltyPoints & "<", html)
         Assert.Contains("Gold Club (Active", html)
         Assert.Contains("Online", html)
     End Sub
