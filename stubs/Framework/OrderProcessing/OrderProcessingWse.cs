@@ -278,7 +278,6 @@ namespace LorlaVel.VSFramework.ReferenceEntityMgmt
         public int Id { get; set; }
         public string Code { get; set; }
         public string Name { get; set; }
-        public override string ToString() => Name;
     }
 
     public class State
@@ -286,8 +285,6 @@ namespace LorlaVel.VSFramework.ReferenceEntityMgmt
         public int Id { get; set; }
         public string Code { get; set; }
         public string Name { get; set; }
-        public string CountryCode { get; set; }
-        public override string ToString() => Name;
     }
 
     public class ReferenceEntityMgmtWse : LegacyServiceProxy
@@ -301,7 +298,7 @@ namespace LorlaVel.VSFramework.ReferenceEntityMgmt
         public State[] GetAllStates(StateEntities entities)
         {
             return Call(svc => svc.GetAllStates(DeviceKey, (OrderProcessing.State.Entities)(int)entities))?
-                .Select(s => new State { Id = s.Id, Code = s.Code, Name = s.Name, CountryCode = s.CountryCode }).ToArray();
+                .Select(s => new State { Id = s.Id, Code = s.Code, Name = s.Name }).ToArray();
         }
     }
 }
