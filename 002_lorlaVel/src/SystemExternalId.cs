@@ -5,7 +5,5 @@ namespace lorlaVel
     /// </summary>
     public class SystemExternalId
     {
-        public string SystemCode { get; set; }
-        public string ExternalId { get; set; }
     }
 }

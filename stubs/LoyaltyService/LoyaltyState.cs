@@ -228,7 +228,7 @@ namespace LoyaltyService
 
         public Session CreateSession(string accessKey)
         {
-            var session = new Session { Key = Guid.NewGuid().ToString("N"), Expires = DateTime.UtcNow.AddHours(1) };
+            var session = new Session { Key = Guid.NewGuid().ToString("N") };
             _sessions[session.Key] = session;
             return session;
         }

@@ -50,7 +50,6 @@ namespace lorlaVel.Connectors.LoyaltyEngine
     public class Session
     {
         public string Key { get; set; }
-        public DateTime Expires { get; set; }
     }
 }
 
