@@ -105,6 +105,8 @@ namespace LoyaltyService
         public List<OrderProcessingQuantityLimit> QuantityLimits { get; set; } = new List<OrderProcessingQuantityLimit>();
         public List<OrderProcessingProgramBalance> ProgramBalances { get; set; } = new List<OrderProcessingProgramBalance>();
         public List<OrderProcessingProductBalance> ProductBalances { get; set; } = new List<OrderProcessingProductBalance>();
+        /// <summary>Sales other stores' POS submitted before this one started (to take back with a multi-store return).</summary>
+        public List<Transaction> Transactions { get; set; } = new List<Transaction>();
     }
 
     public class OrderProcessingState
@@ -157,9 +159,26 @@ namespace LoyaltyService
                 if (customer.Notes != null) state.Notes.AddRange(customer.Notes.Select(n => { n.CustomerId = customer.Id; return n; }));
                 customer.Notes = null;
             }
+            foreach (var sale in state.Data.Transactions)
+            {
+                var customer = state.Data.Customers.FirstOrDefault(c => c.Id == sale.CustomerId);
+                sale.CustomerUid = customer?.Uid ?? Guid.Empty;
+                sale.AccountNumber = customer?.AccountNumber;
+                state.Transactions.Add(sale);
+            }
             var ids = state.Data.Customers.Select(c => c.Id).Concat(state.Data.ShippingAddresses.Select(a => a.Id)).Concat(state.Data.PaymentMethods.Select(p => p.Id))
                 .Concat(state.Data.GroupMemberships.Select(m => m.Id)).Concat(state.Data.AlertNotifications.Select(a => a.Id)).Concat(state.Data.CustomerCoupons.Select(c => c.Id));
             state._nextId = Math.Max(state._nextId, ids.DefaultIfEmpty(0).Max() + 1);
+            foreach (var sale in state.Transactions)
+            {
+                if (sale.Id == 0) sale.Id = state.NextId();
+                if (sale.Uid == Guid.Empty) sale.Uid = Guid.NewGuid();
+                foreach (var line in sale.TransactionLines ?? new List<TransactionLine>())
+                {
+                    if (line.Id == 0) line.Id = state.NextId();
+                    if (line.Uid == Guid.Empty) line.Uid = Guid.NewGuid();
+                }
+            }
             return state;
         }
 
