@@ -9,7 +9,12 @@ INSERT INTO item (itemlookupcode, description, price, taxable) VALUES
     ('BEANS', 'Coffee beans, 1kg', 24.0000, true),
     ('BOOK', 'Brewing guide', 18.0000, false),
     ('POS.ShippingService', 'Shipping', 0.0000, false),
-    ('POS.SalesTax', 'Shipping sales tax', 0.0000, false);
+    ('POS.SalesTax', 'Shipping sales tax', 0.0000, false),
+    -- The items the device profile of the loyalty seed names: shipping, its tax, gift card sale and top-up.
+    ('SHIP', 'Shipping', 0.0000, false),
+    ('SALESTAX', 'Shipping sales tax', 0.0000, false),
+    ('GIFTCARD', 'Gift card', 25.0000, false),
+    ('GIFTCARDINC', 'Gift card top-up', 25.0000, false);
 
 INSERT INTO tender (description, code) VALUES
     ('Cash', 'CASH'),

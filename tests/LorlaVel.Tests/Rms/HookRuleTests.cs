@@ -129,6 +129,31 @@ namespace LorlaVel.Tests.Rms
         }
 
         [Fact]
+        public void TenderActivatesTheGiftCardSoldOnTheSaleForItsPrice()
+        {
+            // The gift card item the device profile names, as the RMS database holds it.
+            var item = (RMSProduct)DBEntityMapper.GetMapper<RMSProduct>().LoadByBusinessKey(_client.DeviceSettings.GiftCardActivateLookupCode);
+            _store.Items.Add(new RmsPos.Item { Id = item.LocalId, ItemLookupCode = item.ItemLookupCode, Description = item.Description, Price = item.Price });
+            var giftCard = Till.Ring(_session, item.ItemLookupCode, 1m);
+
+            bool result;
+            using (var driver = new Cashier().Then<GiftForm>(f =>
+            {
+                Till.Type(f, "txtCardNumber", "6000000000000009");
+                Till.Click(f, "btnOK");
+            }))
+            {
+                result = Till.Press("TenderHook", _session);
+                Assert.True(driver.Done);
+            }
+
+            Assert.True(result);
+            var activation = POSTransInfo.Current.GiftCardTransactionList.Single();
+            Assert.Equal(TenderActions.Activate, activation.Action);
+            Assert.Equal(giftCard.Price, activation.Amount);
+        }
+
+        [Fact]
         public void LoyaltyTenderOffersAtMostTheCustomersBalanceAndPutsTheAmountOnTheLoyaltyTender()
         {
             Till.Ring(_session, "BOOK", 1m);

@@ -58,7 +58,6 @@ namespace LorlaVel.Tests.Rms
             store.Items.Add(new RmsPos.Item { Id = 1, ItemLookupCode = "TEA", Description = "Green tea", Price = 10m });
             store.Items.Add(new RmsPos.Item { Id = 2, ItemLookupCode = "MUG", Description = "Coffee mug", Price = 12m });
             store.Items.Add(new RmsPos.Item { Id = 3, ItemLookupCode = "BOOK", Description = "Brewing guide", Price = 60m });
-            store.Items.Add(new RmsPos.Item { Id = 4, ItemLookupCode = "GCACT", Description = "Gift card", Price = 25m });
             store.ReasonCodes.Add(new RmsPos.ReasonCode { ID = 7, Code = "TEA10", Description = "Tea discount" });
             // The customers of the RMS database, which the hooks write to and set by ID.
             foreach (var customer in DBEntityMapper.GetMapper<RMSCustomer>().GetAll<RMSCustomer>())
