@@ -161,11 +161,12 @@ namespace LoyaltyService
             {
                 summary.LoyaltyPointsAccrued = (int)Math.Floor(cart.Total * Seed.Loyalty.PointsPerUnit);
                 summary.LoyaltyCurrencyAccrued = (int)Math.Floor(cart.Total * Seed.Loyalty.CurrencyPercent / 100);
-                summary.LoyaltyPointsUsed = appliedRules.Sum(r => r.PointsCost);
+                // Points used are reported as a negative number, as the POS's discount form reads them.
+                summary.LoyaltyPointsUsed = -appliedRules.Sum(r => r.PointsCost);
                 foreach (var award in Seed.Loyalty.CouponAwards.Where(a => a.MinimumSubtotal > 0 && cart.Total >= a.MinimumSubtotal))
                     summary.AwardedCoupons.Add(new CouponAccrual { DisplayName = award.DisplayName, Quantity = (int)Math.Floor(cart.Total / award.MinimumSubtotal) });
-                if (summary.LoyaltyPointsUsed > customer.CurrentLoyaltyPoints)
-                    summary.Alerts.Add(Problem(cart.Uid, "The customer has " + customer.CurrentLoyaltyPoints + " points; the discounts need " + summary.LoyaltyPointsUsed + "."));
+                if (-summary.LoyaltyPointsUsed > customer.CurrentLoyaltyPoints)
+                    summary.Alerts.Add(Problem(cart.Uid, "The customer has " + customer.CurrentLoyaltyPoints + " points; the discounts need " + -summary.LoyaltyPointsUsed + "."));
             }
 
             return state.Calculated = new CalculatedCart { Cart = cart, LoyaltySummary = summary };
@@ -260,7 +261,7 @@ namespace LoyaltyService
             if (customer != null)
             {
                 commitment.LoyaltyPointsAccrued = summary.LoyaltyPointsAccrued;
-                commitment.LoyaltyPointsRedeemed = -summary.LoyaltyPointsUsed;
+                commitment.LoyaltyPointsRedeemed = summary.LoyaltyPointsUsed;
                 commitment.LoyaltyCurrencyAccrued = Round(state.Cart.Total * Seed.Loyalty.CurrencyPercent / 100);
                 customer.CurrentLoyaltyPoints += commitment.LoyaltyPointsAccrued + commitment.LoyaltyPointsRedeemed;
                 customer.CurrentLoyaltyCurrency += commitment.LoyaltyCurrencyAccrued;

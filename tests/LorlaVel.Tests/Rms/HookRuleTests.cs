@@ -194,15 +194,21 @@ namespace LorlaVel.Tests.Rms
             // Grace has 100 points; the coupon in the session's coupon variable costs 500.
             _session[_client.DeviceSettings.CouponCodeSessionVariable] = "POINTS10";
             var alerts = new List<string>();
+            string loyalty = null;
 
             bool result;
             using (new Cashier()
                 .Then("MessageBoxForm", m => Till.Answer(m, "Yes"))
-                .Then<DiscountForm>(f => Till.Click(f, "btnOK"))
+                .Then<DiscountForm>(f =>
+                {
+                    loyalty = FormDriver.Find<TextBox>(f, "tbLoyalty").Text;
+                    Till.Click(f, "btnOK");
+                })
                 .Then("MessageBoxForm", m => { alerts.Add(Till.Text(m)); Till.Answer(m, "No"); }))
                 result = Till.Press("TenderHook", _session);
 
             Assert.False(result);
+            Assert.Contains("Will use 500 Points", loyalty);
             Assert.Contains("the discounts need 500", alerts.Single());
         }
 
