@@ -265,6 +265,7 @@ namespace LoyaltyService
                 commitment.LoyaltyCurrencyAccrued = Round(state.Cart.Total * Seed.Loyalty.CurrencyPercent / 100);
                 customer.CurrentLoyaltyPoints += commitment.LoyaltyPointsAccrued + commitment.LoyaltyPointsRedeemed;
                 customer.CurrentLoyaltyCurrency += commitment.LoyaltyCurrencyAccrued;
+                OnBalancesChanged(customer);
                 commitment.ReceiptMessage.Add("Points earned: " + commitment.LoyaltyPointsAccrued);
                 if (commitment.LoyaltyPointsRedeemed != 0)
                     commitment.ReceiptMessage.Add("Points used: " + -commitment.LoyaltyPointsRedeemed);

@@ -245,6 +245,14 @@ namespace LoyaltyService
         /// </summary>
         public event Action<Customer> CustomerSaved;
 
+        /// <summary>
+        /// Raised when a customer's loyalty points or currency change here (a committed cart, a loyalty
+        /// credit or redemption), so a service that keeps the same customers can take the balances.
+        /// </summary>
+        public event Action<Customer> BalancesChanged;
+
+        private void OnBalancesChanged(Customer customer) => BalancesChanged?.Invoke(customer);
+
         public CommandResult<Customer> SaveCustomer(SaveCustomerCommand command)
         {
             var stored = UpsertCustomer(command.Customer ?? throw new ServiceException(HttpStatusCode.BadRequest, "CustomerRequired", "A customer is required."));
@@ -338,6 +346,7 @@ namespace LoyaltyService
             if (customer == null)
                 return Card(CardRequestStatus.NotFound, "No such customer.", 0);
             customer.CurrentLoyaltyCurrency += request.Amount;
+            OnBalancesChanged(customer);
             return Card(CardRequestStatus.Success, "Loyalty currency credited.", customer.CurrentLoyaltyCurrency);
         }
 
@@ -357,6 +366,7 @@ namespace LoyaltyService
             else
             {
                 customer.CurrentLoyaltyCurrency -= request.Amount;
+                OnBalancesChanged(customer);
                 response = Card(CardRequestStatus.Success, "Loyalty currency redeemed.", customer.CurrentLoyaltyCurrency);
             }
             if (request.CommandUid != Guid.Empty)

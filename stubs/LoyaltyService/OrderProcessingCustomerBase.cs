@@ -1,6 +1,6 @@
 // Stand-in for the hosted services (see README): one customer base. Customers the order-processing service saves
-// go into the loyalty engine's state too, and customers saved through the loyalty engine's REST API come into
-// the order-processing state, matched by Uid.
+// go into the loyalty engine's state too, and customers saved through the loyalty engine's REST API, and the
+// loyalty points and currency it books, come into the order-processing state, matched by Uid.
 using System;
 using System.Linq;
 using LorlaVel.VSFramework.OrderProcessing;
@@ -17,6 +17,7 @@ namespace LoyaltyService
         {
             _loyalty = loyalty;
             loyalty.CustomerSaved += FromEngine;
+            loyalty.BalancesChanged += BalancesFromEngine;
         }
 
         /// <summary>Hands a customer this service saved to the loyalty engine (outside this service's lock).</summary>
@@ -61,6 +62,18 @@ namespace LoyaltyService
                 customer.ZipCode = sent.PostalCode;
                 customer.Country = sent.Country;
                 customer.BirthDate = sent.BirthDate ?? customer.BirthDate;
+            }
+        }
+
+        /// <summary>Takes the loyalty points and currency the loyalty engine booked as this service's customer's.</summary>
+        private void BalancesFromEngine(EngineCustomer changed)
+        {
+            lock (_lock)
+            {
+                var customer = Data.Customers.FirstOrDefault(c => c.Uid == changed.Uid);
+                if (customer == null) return;
+                customer.LoyaltyPoints = changed.CurrentLoyaltyPoints;
+                customer.LoyaltyDollars = changed.CurrentLoyaltyCurrency;
             }
         }
     }

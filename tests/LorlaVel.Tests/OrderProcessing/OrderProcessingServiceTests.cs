@@ -8,6 +8,7 @@ using LorlaVel.POSConnector.Core;
 using LorlaVel.VSFramework.OrderProcessing;
 using POSConnector.Core.Services;
 using Xunit;
+using Engine = lorlaVel.Connectors.LoyaltyEngine;
 
 namespace LorlaVel.Tests.OrderProcessing
 {
@@ -92,15 +93,44 @@ namespace LorlaVel.Tests.OrderProcessing
             Assert.Contains("OLD5", calculation.Problems.Single().Message);
         }
 
-        [Fact]
-        public async Task ARegisteredClientReachesTheServiceAtTheAddressItsDeviceProfileGives()
+        private LoyaltyClient RegisteredClient()
         {
             var settings = ConnectorSettings.Current;
-            settings.UseDefaultUrl = true;
             settings.LoginDomain = LoyaltyServiceFixture.LoginDomain;
             settings.AccessKey = new lorlaVel.Utilities.EncryptDecrypt().EncryptData(LoyaltyServiceFixture.AccessKey);
             settings.OverrideDomainUrl = _service.BaseUrl;
-            var client = new LoyaltyClient(settings);
+            return new LoyaltyClient(settings);
+        }
+
+        [Fact]
+        public async Task ACustomerLoadedAfterASaleHasThePointsAndCurrencyTheSaleBooked()
+        {
+            var customer = NewCustomer("Noether");
+            var client = RegisteredClient();
+            await client.RegisterAsync();
+            // The sale as the tender and receipt hooks book it on the loyalty engine.
+            var cartUid = Guid.NewGuid();
+            await client.LoyaltyService.CartResource.CalculateAsync(new Engine.CalculateCartCommand
+            {
+                Uid = Guid.NewGuid(),
+                Cart = new Engine.Cart { Uid = cartUid, ChannelCode = "STORE", Customer = new Engine.Customer { Uid = customer.Uid },
+                    Lines = new List<Engine.Entities.CartLine> { new Engine.Entities.CartLine { ExternalKey = "1", ProductCode = "BEANS", Quantity = 2, Price = 24m } } }
+            });
+            await client.LoyaltyService.CartResource.CommitAsync(new Engine.CommitCartCommand { Uid = Guid.NewGuid(), CartUid = cartUid });
+
+            var booked = await client.LoyaltyService.CustomerResource.GetAsync(customer.Uid);
+            var loaded = await _orders.LoadCustomerByUidAsync(customer.Uid, Customer.Entities.None, CancellationToken.None);
+
+            Assert.NotEqual(0, booked.CurrentLoyaltyPoints);
+            Assert.Equal(booked.CurrentLoyaltyPoints, loaded.LoyaltyPoints);
+            Assert.Equal(booked.CurrentLoyaltyCurrency, loaded.LoyaltyDollars);
+        }
+
+        [Fact]
+        public async Task ARegisteredClientReachesTheServiceAtTheAddressItsDeviceProfileGives()
+        {
+            ConnectorSettings.Current.UseDefaultUrl = true;
+            var client = RegisteredClient();
 
             await client.RegisterAsync();
             var device = await client.LegacyService.GetCurrentDeviceAsync(CancellationToken.None);
