@@ -45,10 +45,16 @@ namespace LoyaltyService
         private readonly LoyaltyState _state;
         private readonly HttpListener _listener = new HttpListener();
         private readonly List<Route> _routes = new List<Route>();
+        private readonly TextWriter _log;
 
-        public LoyaltyServer(LoyaltyState state)
+        /// <summary>
+        /// With a log, each call served is written to it as one line: method, path, and the cart's Uid
+        /// on cart calls, so a person can act on the cart a snippet page would.
+        /// </summary>
+        public LoyaltyServer(LoyaltyState state, TextWriter log = null)
         {
             _state = state;
+            _log = log;
             _listener.Prefixes.Add(state.BaseUrl);
 
             // Domain service (provisioning and service URLs), at the root.
@@ -140,6 +146,7 @@ namespace LoyaltyService
                 if (context.Request.HttpMethod == "GET" && path.StartsWith(LoyaltyState.SnippetsPrefix + "POS/", StringComparison.OrdinalIgnoreCase))
                 {
                     Write(response, HttpStatusCode.OK, "text/html", "<html><body>POS snippet " + WebUtility.HtmlEncode(path) + "</body></html>");
+                    Log(context, path, context.Request.QueryString["CartUID"], "");
                     return;
                 }
 
@@ -163,9 +170,11 @@ namespace LoyaltyService
 
                 var envelope = new RestResponse<object> { Context = path, Status = "success", Data = data };
                 Write(response, HttpStatusCode.OK, "application/json", JsonConvert.SerializeObject(envelope));
+                Log(context, path, CartOf(data)?.ToString(), "");
             }
             catch (ServiceException e)
             {
+                Log(context, context.Request.Url.AbsolutePath.TrimStart('/'), null, " -> " + (int)e.Status + " " + e.Message);
                 Write(response, e.Status, "application/json", JsonConvert.SerializeObject(new ApiError { Code = e.Code, Message = e.Message }));
             }
             catch (Exception e)
@@ -173,6 +182,14 @@ namespace LoyaltyService
                 Write(response, HttpStatusCode.InternalServerError, "application/json", JsonConvert.SerializeObject(new ApiError { Code = "ServerError", Message = e.Message }));
             }
         }
+
+        private void Log(HttpListenerContext context, string path, string cartUid, string outcome) =>
+            _log?.WriteLine(context.Request.HttpMethod + " " + path + (string.IsNullOrEmpty(cartUid) ? "" : " cart " + cartUid) + outcome);
+
+        private static Guid? CartOf(object data) =>
+            (data as lorlaVel.Connectors.LoyaltyEngine.CalculatedCart)?.Cart?.Uid
+            ?? (data as lorlaVel.Connectors.LoyaltyEngine.CartApproval)?.CartUid
+            ?? (data as lorlaVel.Connectors.LoyaltyEngine.CartCommitment)?.Cart?.Uid;
 
         private static void Write(HttpListenerResponse response, HttpStatusCode status, string contentType, string text)
         {

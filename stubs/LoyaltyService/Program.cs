@@ -20,7 +20,8 @@ namespace LoyaltyService
                 else if (args[i] == "--seed") seed = args[++i];
             }
 
-            using (Start(port, seed))
+            // Run as the exe, each call served is printed (see LoyaltyServer); in-process hosts stay quiet.
+            using (Start(port, seed, Console.Out))
             {
                 Console.WriteLine("Loyalty services on http://127.0.0.1:{0}/, order processing on port {1}", port, port + 1);
                 new ManualResetEvent(false).WaitOne();
@@ -28,12 +29,13 @@ namespace LoyaltyService
         }
 
         /// <summary>
-        /// Starts the REST services on the port and the order-processing service on the next one.
+        /// Starts the REST services on the port and the order-processing service on the next one; with
+        /// a log, the REST calls served are written to it.
         /// </summary>
-        public static IDisposable Start(int port, string seedFile)
+        public static IDisposable Start(int port, string seedFile, System.IO.TextWriter log = null)
         {
             var state = LoyaltyState.Load(seedFile, "http://127.0.0.1:" + port + "/");
-            var server = new LoyaltyServer(state);
+            var server = new LoyaltyServer(state, log);
             server.Start();
             var orderProcessing = OrderProcessingHost.Start("http://127.0.0.1:" + (port + 1) + "/", seedFile, state);
             return new Servers(server, orderProcessing);
