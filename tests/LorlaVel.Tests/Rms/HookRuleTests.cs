@@ -129,6 +129,31 @@ namespace LorlaVel.Tests.Rms
         }
 
         [Fact]
+        public void TenderActivatesTheGiftCardSoldOnTheSaleForItsPrice()
+        {
+            // The gift card item the device profile names, as the RMS database holds it.
+            var item = (RMSProduct)DBEntityMapper.GetMapper<RMSProduct>().LoadByBusinessKey(_client.DeviceSettings.GiftCardActivateLookupCode);
+            _store.Items.Add(new RmsPos.Item { Id = item.LocalId, ItemLookupCode = item.ItemLookupCode, Description = item.Description, Price = item.Price });
+            var giftCard = Till.Ring(_session, item.ItemLookupCode, 1m);
+
+            bool result;
+            using (var driver = new Cashier().Then<GiftForm>(f =>
+            {
+                Till.Type(f, "txtCardNumber", "6000000000000009");
+                Till.Click(f, "btnOK");
+            }))
+            {
+                result = Till.Press("TenderHook", _session);
+                Assert.True(driver.Done);
+            }
+
+            Assert.True(result);
+            var activation = POSTransInfo.Current.GiftCardTransactionList.Single();
+            Assert.Equal(TenderActions.Activate, activation.Action);
+            Assert.Equal(giftCard.Price, activation.Amount);
+        }
+
+        [Fact]
         public void LoyaltyTenderOffersAtMostTheCustomersBalanceAndPutsTheAmountOnTheLoyaltyTender()
         {
             Till.Ring(_session, "BOOK", 1m);
@@ -169,15 +194,21 @@ namespace LorlaVel.Tests.Rms
             // Grace has 100 points; the coupon in the session's coupon variable costs 500.
             _session[_client.DeviceSettings.CouponCodeSessionVariable] = "POINTS10";
             var alerts = new List<string>();
+            string loyalty = null;
 
             bool result;
             using (new Cashier()
                 .Then("MessageBoxForm", m => Till.Answer(m, "Yes"))
-                .Then<DiscountForm>(f => Till.Click(f, "btnOK"))
+                .Then<DiscountForm>(f =>
+                {
+                    loyalty = FormDriver.Find<TextBox>(f, "tbLoyalty").Text;
+                    Till.Click(f, "btnOK");
+                })
                 .Then("MessageBoxForm", m => { alerts.Add(Till.Text(m)); Till.Answer(m, "No"); }))
                 result = Till.Press("TenderHook", _session);
 
             Assert.False(result);
+            Assert.Contains("Will use 500 Points", loyalty);
             Assert.Contains("the discounts need 500", alerts.Single());
         }
 
