@@ -86,7 +86,8 @@ namespace LoyaltyService
             {
                 line.SalePrice = line.Price;
                 line.DiscountReasonCode = null;
-                var priceRule = Seed.PriceRules.FirstOrDefault(r => Same(r.ProductCode, line.ProductCode) && (r.PriceLevelCode == null || Same(r.PriceLevelCode, cart.PriceLevelCode)) && !IsExcluded(state, r.Uid, r.Code));
+                // A returned line (negative quantity) keeps the price it was sold at, as discounts leave it too.
+                var priceRule = line.Quantity <= 0 ? null : Seed.PriceRules.FirstOrDefault(r => Same(r.ProductCode, line.ProductCode) && (r.PriceLevelCode == null || Same(r.PriceLevelCode, cart.PriceLevelCode)) && !IsExcluded(state, r.Uid, r.Code));
                 if (priceRule != null)
                 {
                     line.SalePrice = priceRule.Price;
