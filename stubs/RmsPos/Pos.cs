@@ -8,6 +8,8 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
 using Microsoft.Win32;
 
 namespace RmsPos
@@ -43,6 +45,9 @@ quit";
             Store = store;
             _out = output;
             Session = new Session(store);
+            // RMS is a windowed program: its thread has Windows Forms' context before any hook runs,
+            // so the awaits of the hooks' dialogs come back on it.
+            SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
             // An RMS install creates the Hooks key; HookInstall writes the entries into it.
             Registry.LocalMachine.CreateSubKey(HooksKey).Close();
         }
@@ -63,7 +68,10 @@ quit";
             }
         }
 
-        /// <summary>Carries out one typed command and prints the state after it.</summary>
+        /// <summary>
+        /// Carries out one typed command, redraws the status panel and prints the state after it;
+        /// then lets Windows Forms handle what is pending, as RMS's message loop does.
+        /// </summary>
         public void Execute(string line)
         {
             var words = line.Trim().Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
@@ -76,7 +84,7 @@ quit";
                 if (command == "help") { _out.WriteLine(Help); return; }
                 if (command == "hooks") { ListHooks(); return; }
                 if (command == "buttons") { ListButtons(); return; }
-                if (command == "status") { ShowStatus(); return; }
+                if (command == "status") { ShowStatus(true); return; }
                 if (command == "start") Start();
                 else if (!Started) { _out.WriteLine("POS is not started: type start."); return; }
                 else if (command == "new") NewTransaction();
@@ -88,10 +96,15 @@ quit";
                 else if (command == "tenderend") EndTender();
                 else if (command == "receipt") Receipt();
                 else if (command != "show") { _out.WriteLine("Unknown command. Type help."); return; }
+                ShowStatus(false);
             }
             catch (Exception ex)
             {
                 _out.WriteLine("Error: " + ex.Message);
+            }
+            finally
+            {
+                Application.DoEvents();
             }
             Print();
         }
@@ -171,11 +184,11 @@ quit";
                 return;
             }
             Call(TenderEnd, "TenderEnd");
-            // Change goes back on the last tender entered.
+            // Change is given in cash.
             var change = -transaction.TotalDue;
             if (change > 0)
             {
-                transaction.Tenders.Last(t => t.AmountIn != 0).AmountOut += change;
+                transaction.Tenders.First(t => t.Descriptor.Code == "CASH").AmountOut += change;
                 _out.WriteLine("Change: " + Money(change));
             }
             Store.Save(transaction, Session.Cashier);
@@ -224,15 +237,16 @@ quit";
 
         /// <summary>
         /// The status panel: RMS shows the page named in POSUser\Display and calls its script, which hands
-        /// the values on to the object the page creates. Without a script engine here, this does what the
-        /// page's functions do: SetClientParameter, SetCustomerId, then Refresh (GetStatusHTML).
+        /// the values on to the object the page creates, whenever the transaction changes. Without a script
+        /// engine here, this does what the page's functions do: SetClientParameter, SetCustomerId, then
+        /// Refresh (GetStatusHTML); print shows the page's HTML.
         /// </summary>
-        void ShowStatus()
+        void ShowStatus(bool print)
         {
             string page;
             using (var key = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Microsoft\Retail Management System\Store Operations\POSUser\Display"))
                 page = Convert.ToString(key?.GetValue("TransactionWebStatusFilename") ?? "");
-            if (page == "" || !File.Exists(page)) { _out.WriteLine("No status page installed."); return; }
+            if (page == "" || !File.Exists(page)) { if (print) _out.WriteLine("No status page installed."); return; }
             if (_statusWindow == null)
             {
                 var progId = System.Text.RegularExpressions.Regex.Match(File.ReadAllText(page), "ActiveXObject\\(\"([^\"]+)\"\\)").Groups[1].Value;
@@ -244,7 +258,8 @@ quit";
             Parameter("registernumber", RegisterNumber().ToString());
             Parameter("cashiername", Session.Cashier.Name);
             type.InvokeMember("CustomerId", BindingFlags.SetProperty, null, _statusWindow, new object[] { Session.Transaction.Customer.ID });
-            _out.WriteLine(type.InvokeMember("GetStatusHTML", BindingFlags.InvokeMethod, null, _statusWindow, null));
+            var html = type.InvokeMember("GetStatusHTML", BindingFlags.InvokeMethod, null, _statusWindow, null);
+            if (print) _out.WriteLine(html);
         }
 
         static int RegisterNumber()
