@@ -59,6 +59,19 @@ Public Class CustomerHookTests
     End Sub
 
     <Fact>
+    Public Sub QuickSignupSavesANewCustomerAndAttachesIt()
+        Using driver = New FormDriver().Then(Of QuickSignup)(Sub(f) Fill(f, New Dictionary(Of String, String) From {
+                {"FirstName", "Alan"}, {"LastName", "Turing"}, {"EmailAddress", "alan@example.com"}}))
+            _pos.Execute("button QuickSignupHook")
+            Assert.True(driver.Done)
+        End Using
+
+        Assert.Equal("Turing", POSTransInfo.Current.LoadedCustomer.LastName)
+        Assert.Equal("Turing", _hooks.Client.CurrentCustomer.LastName)
+        Assert.NotEqual(0, POSTransInfo.Current.RMSCustomerId)
+    End Sub
+
+    <Fact>
     Public Sub EmailRegistrationSignsUpTheCustomerGiven()
         Using driver = New FormDriver().Then(Of QuickSignup)(Sub(f) Fill(f, New Dictionary(Of String, String) From {
                 {"FirstName", "Edsger"}, {"LastName", "Dijkstra"}, {"EmailAddress", "edsger@example.com"}}))
