@@ -69,6 +69,9 @@ namespace LorlaVel.Tests.EndToEnd
         {
             using var ui = new Core.UiContext();
             TestEnvironment.Run(Assembly.Load("HookInstall"), "SET");
+            // The administrator's status page: RMS redraws it as the sale changes.
+            using (var display = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Microsoft\Retail Management System\Store Operations\POSUser\Display"))
+                display.SetValue("TransactionWebStatusFilename", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Images", "status.htm"));
 
             Assert.Contains("InitializeTransaction: LorlaVel.RMSComHooks.InitializeTransactionHook.Process -> True", Type("start"));
             Assert.True(_pos.Started);
@@ -118,6 +121,26 @@ namespace LorlaVel.Tests.EndToEnd
                 command.Parameters.AddWithValue("number", number);
                 connection.Open();
                 Assert.Equal(1, Convert.ToInt32(command.ExecuteScalar()));
+            }
+
+            // The next sale for the same customer gets a cart of its own; paid by card and cash,
+            // the change is given in cash and the card keeps what was entered on it.
+            Type("customer 1002");
+            Type("item MUG");
+            _dialogs.Then("DiscountForm", f => Till.Click(f, "btnOK"));
+            Assert.Contains("Tender: LorlaVel.RMSComHooks.TenderHook.Process -> True", Type("tender"));
+            var card = _pos.Session.Transaction.TotalDue - 5m;
+            Type("pay 4 " + card.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            Type("pay Cash 20");
+            Assert.Contains("Cash 20.00 out 15.00", Type("tenderend"));
+            number = _pos.Session.Transaction.TransactionNumber;
+            Assert.Matches(@"Variables: .*\d+ Points", Type("receipt"));
+            using (var connection = new Npgsql.NpgsqlConnection(_database.ConnectionString))
+            using (var command = new Npgsql.NpgsqlCommand("SELECT amount FROM tenderentry WHERE transactionnumber = @number AND tenderid = 4", connection))
+            {
+                command.Parameters.AddWithValue("number", number);
+                connection.Open();
+                Assert.Equal(card, Convert.ToDecimal(command.ExecuteScalar()));
             }
             Assert.Empty(_dialogs.Unexpected);
         }
