@@ -96,7 +96,8 @@ quit";
                 else if (command == "tenderend") EndTender();
                 else if (command == "receipt") Receipt();
                 else if (command != "show") { _out.WriteLine("Unknown command. Type help."); return; }
-                ShowStatus(false);
+                // The tender screen covers the status panel: it is redrawn when the sale on the main screen changes.
+                if (command != "tender" && command != "pay" && command != "tenderend") ShowStatus(false);
             }
             catch (Exception ex)
             {

@@ -34,9 +34,10 @@ Public Class OrderHookTests
 
     <Fact>
     Public Sub ShippingGoesAheadForALoyaltyCustomerWithItems()
-        Dim client = _hooks.OnlineClient()
+        _hooks.OnlineClient().ClearCustomer()
         Dim pos = StartedPos()
-        client.SetCurrentCustomer(AsyncHelper.RunSync(Function() client.LoyaltyService.CustomerResource.GetAsync(New Guid("c0000000-0000-4000-8000-000000000001"))))
+        ' The RMS customer only: the hook finds the loyalty customer by the account number.
+        pos.Execute("customer 1001")
         pos.Execute("item MUG")
 
         pos.Execute("button Shipping")

@@ -28,11 +28,15 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
     public string AccountNumber { get; set; }
     public CustomerResolution Resolution { get; private set; }
 
-    private async void CustomerResolver_Load(object sender, EventArgs e)
+    /// <summary>
+    /// Searches without awaiting on the dialog's thread: hooks show this dialog from inside
+    /// AsyncHelper.RunSync too, where no message loop would run a continuation posted back.
+    /// </summary>
+    private void CustomerResolver_Load(object sender, EventArgs e)
     {
       try
       {
-        var customers = (await _client.LoyaltyService.CustomerResource.SearchAsync(AccountNumber).ConfigureAwait(true))?.ToList() ?? new List<Customer>();
+        var customers = AsyncHelper.RunSync(() => _client.LoyaltyService.CustomerResource.SearchAsync(AccountNumber))?.ToList() ?? new List<Customer>();
         if (customers.Count == 0)
         {
           Resolution.Status = CustomerResolution.ResolutionStatus.NotFound;
