@@ -7,14 +7,15 @@ using LorlaVel.VSFramework.Mapper;
 namespace LorlaVel.POSConnector.RMS
 {
   /// <summary>
-  /// Puts a loyalty customer on the RMS transaction: the RMS customer with the loyalty customer's
-  /// code as account number is found, or created, and kept up to date, then set on the
-  /// transaction. No customer clears the transaction's customer.
+  /// Puts a loyalty customer on the client and the RMS transaction: the RMS customer with the loyalty
+  /// customer's code as account number is found, or created, and kept up to date, then set on the
+  /// transaction. No customer clears the client's and the transaction's customer.
   /// </summary>
   public static class CustomerMapping
   {
     public static void SetCustomerToTransaction(POSSession session, ILoyaltyClient client, Customer customer)
     {
+      client.SetCurrentCustomer(customer);
       if (customer == null)
       {
         session.Transaction.ClearCustomer();
