@@ -100,6 +100,13 @@ namespace LorlaVel.Controls
 
         public WizardPageCollection Pages { get; private set; }
 
+        /// <summary>The wizard keeps the size the designer gives it: sizing to its contents would leave the pages no room.</summary>
+        public override bool AutoSize
+        {
+            get { return false; }
+            set { }
+        }
+
         public Image WelcomeImage { get; set; }
 
         public Font WelcomeTitleFont { get; set; }
