@@ -166,7 +166,8 @@ namespace LorlaVel.POSConnector.Core
         }
 
         const Customer.Entities CustomerEntities = Customer.Entities.CustomerNote | Customer.Entities.LoyaltyProgramMembership |
-            Customer.Entities.SubscriberGroupMembership | Customer.Entities.ClubMembership | Customer.Entities.EventMembership;
+            Customer.Entities.SubscriberGroupMembership | Customer.Entities.ClubMembership | Customer.Entities.EventMembership |
+            Customer.Entities.PaymentMethod;
 
         private Task LoadCustomerAsync(string accountNumber)
         {

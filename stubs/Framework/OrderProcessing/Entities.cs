@@ -280,6 +280,10 @@ namespace LorlaVel.VSFramework.OrderProcessing
         public int Value => _item.Value;
         public bool Default => _item.Default;
         public override string ToString() => _item.Name;
+
+        /// <summary>Entries of the same code item are equal, so a list finds an entry made anew for its item.</summary>
+        public override bool Equals(object obj) => obj is CustomCodeItem other && other._item == _item;
+        public override int GetHashCode() => _item.GetHashCode();
     }
 
     [DataContract(Namespace = Ns.Value)]
