@@ -186,14 +186,15 @@ namespace LorlaVel.POSConnector.Core
 			// History pages
 			this.purchaseHistoryGrid = Grid("purchaseHistoryGrid", "purchaseHistoryIdColumn", "purchaseHistoryDateColumn", "purchaseHistoryStoreColumn", "purchaseHistoryReferenceNumberColumn",
 				"purchaseHistoryLookupCodeColumn", "purchaseHistoryDescriptionColumn", "purchaseHistoryPriceColumn", "purchaseHistoryQuantityColumn", "purchaseHistoryLineCommentColumn", "purchaseHistoryTransactionCommentColumn");
-			this.visitHistoryGrid = Grid("visitHistoryGrid", "Id", "Date", "Store", "Reference", "Type", "Quantity", "Comment");
+			Headers(this.purchaseHistoryGrid, "Id", "Date", "Store", "Reference", "Item", "Description", "Price", "Quantity", "Line Comment", "Comment");
+			this.visitHistoryGrid = Grid("visitHistoryGrid", "Id", "Date", "Store", "Reference", "Type", "Description", "Quantity");
 
 			// Membership pages
 			this.clubsList = Grid("clubsList", "Club", "Delivery", "Status", "Started");
 			this.clubsList.SelectionChanged += this.ClubsList_SelectionChanged;
 			this.clubSignupButton = PageButton("clubSignupButton", "Sign Up", this.ClubSignupButton_Click);
 			this.editClubMembershipButton = PageButton("editClubMembershipButton", "Edit", this.EditClubMembershipButton_Click);
-			this.groupsList = Grid("groupsList", "Id", "EditAtPOS", "Group", "Joined");
+			this.groupsList = Grid("groupsList", "Id", "Edit at POS", "Group", "Joined");
 			this.groupsList.SelectionChanged += this.GroupsList_SelectionChanged;
 			this.addGroupMembershipButton = PageButton("addGroupMembershipButton", "Join", this.AddGroupMembershipButton_Click);
 			this.leaveGroupMembershipButton = PageButton("leaveGroupMembershipButton", "Leave", null);
@@ -209,7 +210,7 @@ namespace LorlaVel.POSConnector.Core
 			this.pickupReceiptButton = PageButton("pickupReceiptButton", "Receipt", null);
 
 			// Loyalty and rule pages
-			this.programBalanceGrid = Grid("programBalanceGrid", "Program", "Balance", "Earned", "Redeemed", "Expires", "Status");
+			this.programBalanceGrid = Grid("programBalanceGrid", "Id", "Code", "Name", "Quantity");
 			this.couponGrid = Grid("couponGrid", "Status", "Code", "Name", "Used", "Active", "Start", "End");
 			this.discountRuleGrid = Grid("discountRuleGrid", "Code", "Name", "Type", "Scope", "Priority", "Reason");
 
@@ -286,6 +287,13 @@ namespace LorlaVel.POSConnector.Core
 			foreach (var column in columns)
 				grid.Columns.Add(new DataGridViewTextBoxColumn { Name = column, HeaderText = column });
 			return grid;
+		}
+
+		/// <summary>Gives the grid's columns, in order, headers other than their names.</summary>
+		private static void Headers(DataGridView grid, params string[] headers)
+		{
+			for (int i = 0; i < headers.Length; i++)
+				grid.Columns[i].HeaderText = headers[i];
 		}
 
 		private static void AddField(TableLayoutPanel table, string caption, Control value)
