@@ -60,6 +60,13 @@ Public Class OrderHookTests
 
     <Fact>
     Public Sub MultiStoreReturnRebuildsAnotherStoresSaleAsAReturn()
+        ' The form's awaits run on this test's thread, whichever thread showed the first form.
+        Using New LorlaVel.Tests.Core.UiContext()
+            MultiStoreReturnAndTender()
+        End Using
+    End Sub
+
+    Private Sub MultiStoreReturnAndTender()
         Dim client = _hooks.OnlineClient()
         ' A sale at the Harbor store (S002) of customer 1001, as that store's POS submitted it.
         Dim sale = client.LegacyService.SubmitTransactionWithBalances(New Legacy.Transaction With {
@@ -68,7 +75,11 @@ Public Class OrderHookTests
                 New Legacy.TransactionLine With {.LookupCode = "MUG", .Description = "Coffee mug", .Price = 12D, .Quantity = 2, .ExternalKey = "1", .TaxDetails = New List(Of Legacy.TaxDetail)}}},
             Nothing, False, False, False)
         Assert.NotNull(sale.Value)
-        Dim pos = StartedPos()
+        ' The store is the RMS database, with the return button; the client holds another customer.
+        Dim pos = New RmsPos.Pos(New RmsPos.Database(_hooks.Db.ConnectionString), _output)
+        pos.Execute("start")
+        _hooks.Db.Scalar("INSERT INTO custombutton (sequencenumber, command, caption) SELECT 2, 'LorlaVel.RMSComHooks.MultiStoreReturnHook', 'Return' WHERE NOT EXISTS (SELECT 1 FROM custombutton WHERE caption = 'Return')")
+        client.SetCurrentCustomer(AsyncHelper.RunSync(Function() client.LoyaltyService.CustomerResource.GetAsync(New Guid("c0000000-0000-4000-8000-000000000002"))))
 
         Using driver = New FormDriver().Then(Of MultiStoreReturn)(
             Sub(f)
@@ -87,5 +98,11 @@ Public Class OrderHookTests
         Assert.Equal("MUG", entry.Item.ItemLookupCode)
         Assert.Equal(-2D, entry.QuantityPurchased)
         Assert.Equal(sale.Value.Uid, POSTransInfo.Current.TransReturn.Uid)
+        ' The return's customer reaches the client, so the tender takes the return.
+        Assert.Equal("1001", client.CurrentCustomer.Code)
+        Using driver = New FormDriver().Then(Of Dialogs.DiscountForm)(Sub(f) FormDriver.Find(Of Button)(f, "btnOK").PerformClick())
+            pos.Execute("tender")
+        End Using
+        Assert.Contains("Tender: LorlaVel.RMSComHooks.TenderHook.Process -> True", _output.ToString())
     End Sub
 End Class

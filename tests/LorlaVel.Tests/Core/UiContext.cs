@@ -10,7 +10,7 @@ namespace LorlaVel.Tests.Core
     /// have left; this one posts through a control of the current thread, so the continuations run
     /// in whatever message loop the thread is in (a pump or a modal dialog).
     /// </summary>
-    sealed class UiContext : SynchronizationContext, IDisposable
+    public sealed class UiContext : SynchronizationContext, IDisposable
     {
         readonly Control _control = new Control();
         readonly SynchronizationContext _previous = Current;
