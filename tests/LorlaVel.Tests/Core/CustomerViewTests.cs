@@ -34,6 +34,52 @@ namespace LorlaVel.Tests.Core
             }
         }
 
+        /// <summary>The first row's cell under the column a person reads by its header.</summary>
+        static object Cell(DataGridView grid, string header) =>
+            grid.Rows[0].Cells[grid.Columns.Cast<DataGridViewColumn>().Single(c => c.HeaderText == header).Index].Value;
+
+        [Fact]
+        public void SignsTheCustomerUpForAClubThroughTheWizard()
+        {
+            using var ui = new UiContext();
+            var settings = CoreSettings.Locked(_service);
+            // The club wizard reaches order processing through the older service's URL.
+            settings.UseDefaultUrl = false;
+            settings.CustomUrl = "http://127.0.0.1:" + (_service.Port + 1);
+            var client = new LoyaltyClient(settings);
+            Task.Run(() => client.RegisterAsync()).Wait();
+            bool listShown = false;
+
+            using (var view = new CustomerView(client) { AccountNumber = "1001", CashierCode = "1" })
+            using (var driver = new FormDriver().Then<LorlaVel.POSConnector.ClubSignupWizard>(f =>
+                   {
+                       // The club list fits on the page the wizard shows, and Gold Club is chosen.
+                       var list = FormDriver.Find<ListBox>(f, "lbClubList");
+                       listShown = list.Parent.Height >= list.Bottom && list.SelectedItem?.ToString() == "Gold Club";
+                       var next = f.Controls.Find("signupWizard", false)[0].Controls.OfType<Panel>()
+                           .SelectMany(p => p.Controls.OfType<Button>()).Single(b => b.Text == "&Next >");
+                       var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                       timer.Tick += (s, e) =>
+                       {
+                           if (f.IsDisposed || !f.Visible) { timer.Dispose(); return; }
+                           if (next.Enabled) next.PerformClick();
+                       };
+                       timer.Start();
+                   }))
+            {
+                view.Show();
+                var clubs = FormDriver.Find<DataGridView>(view, "clubsList");
+                Pump(() => FormDriver.Find<DataGridView>(view, "couponGrid").Rows.Count > 0);
+                ((ToolStrip)FormDriver.Find<Control>(view, "tsMenu")).Items["clubsButton"].PerformClick();
+                FormDriver.Find<Button>(view, "clubSignupButton").PerformClick();
+                Pump(() => clubs.Rows.Count > 0);
+
+                Assert.True(driver.Done);
+                Assert.True(listShown);
+                Assert.Equal("Gold Club", Cell(clubs, "Club"));
+            }
+        }
+
         [Fact]
         public void ShowsTheCustomerAndAddsANote()
         {
@@ -58,7 +104,11 @@ namespace LorlaVel.Tests.Core
                 Assert.Equal("1001", FormDriver.Find<Label>(view, "accountNumberValueLabel").Text);
                 Assert.Equal("ada@example.com", FormDriver.Find<Label>(view, "emailAddressValueLabel").Text);
                 Assert.Equal("12 Main St", FormDriver.Find<Label>(view, "address1ValueLabel").Text);
-                Assert.Equal("SAVE10", coupons.Rows[0].Cells[1].Value);
+                Assert.Equal("SAVE10", Cell(coupons, "Code"));
+                // The program balance as the Loyalty page shows it under its headers.
+                var balances = FormDriver.Find<DataGridView>(view, "programBalanceGrid");
+                Assert.Equal("WINE12", Cell(balances, "Code"));
+                Assert.Equal("Buy 12 get 1", Cell(balances, "Name"));
 
                 var notes = FormDriver.Find<ListBox>(view, "notesListBox");
                 ((ToolStrip)FormDriver.Find<Control>(view, "tsMenu")).Items["notesButton"].PerformClick();
