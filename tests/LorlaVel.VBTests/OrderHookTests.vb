@@ -19,6 +19,7 @@ Public Class OrderHookTests
         _hooks = hooks
         hooks.BeforeEachTest()
         _store.Items.Add(New RmsPos.Item With {.Id = 1, .ItemLookupCode = "MUG", .Description = "Coffee mug", .Price = 12D})
+        _store.Customers.Add(New RmsPos.Customer With {.ID = 1, .AccountNumber = "1001"})
         _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 1, .Caption = "Shipping", .Command = "LorlaVel.RMSComHooks.ShippingHook"})
         _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 2, .Caption = "Return", .Command = "LorlaVel.RMSComHooks.MultiStoreReturnHook"})
         ' The shipping and shipping-tax items the device profile names, in the RMS database.
@@ -105,5 +106,7 @@ Public Class OrderHookTests
             pos.Execute("tender")
         End Using
         Assert.Contains("Tender: LorlaVel.RMSComHooks.TenderHook.Process -> True", _output.ToString())
+        ' The mugs go back at the price they were sold at, whatever sale price runs now.
+        Assert.Equal(12D, entry.Price)
     End Sub
 End Class
