@@ -22,9 +22,6 @@ Public Class OrderHookTests
         _store.Customers.Add(New RmsPos.Customer With {.ID = 1, .AccountNumber = "1001"})
         _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 1, .Caption = "Shipping", .Command = "LorlaVel.RMSComHooks.ShippingHook"})
         _store.Buttons.Add(New RmsPos.Button With {.SequenceNumber = 2, .Caption = "Return", .Command = "LorlaVel.RMSComHooks.MultiStoreReturnHook"})
-        ' The shipping and shipping-tax items the device profile names, in the RMS database.
-        hooks.Db.Scalar("INSERT INTO item (itemlookupcode, description, price, taxable) SELECT 'SHIP', 'Shipping', 0, false WHERE NOT EXISTS (SELECT 1 FROM item WHERE itemlookupcode = 'SHIP')")
-        hooks.Db.Scalar("INSERT INTO item (itemlookupcode, description, price, taxable) SELECT 'SALESTAX', 'Sales tax', 0, false WHERE NOT EXISTS (SELECT 1 FROM item WHERE itemlookupcode = 'SALESTAX')")
     End Sub
 
     Private Function StartedPos() As RmsPos.Pos
