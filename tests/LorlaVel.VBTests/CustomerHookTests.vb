@@ -47,7 +47,15 @@ Public Class CustomerHookTests
             Sub(f)
                 account = f.AccountNumber
                 items.AddRange(FormDriver.Find(Of ToolStrip)(f, "toolStrip").Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
-                f.Close()
+                ' A person closes the screen once it has loaded the customer; the coupons come last.
+                Dim coupons = FormDriver.Find(Of DataGridView)(f, "couponGrid")
+                Dim closer As New System.Windows.Forms.Timer With {.Interval = 50}
+                AddHandler closer.Tick, Sub()
+                                            If coupons.Rows.Count = 0 Then Return
+                                            closer.Dispose()
+                                            f.Close()
+                                        End Sub
+                closer.Start()
             End Sub)
             _pos.Execute("button POSConnectorHook")
             Assert.True(driver.Done)
