@@ -358,15 +358,10 @@ namespace LoyaltyService
                     reports.Add(Problem("CustomerId", "The transaction's customer was not found."));
                 if (reports.Count > 0) return null;
                 stored.Id = _state.NextId();
-                if (stored.Uid == Guid.Empty) stored.Uid = Guid.NewGuid();
+                _state.Identify(stored);
                 stored.Created = stored.Created ?? DateTime.Now;
                 stored.StoreId = stored.StoreId != 0 ? stored.StoreId : device.StoreId;
                 stored.Store = null;
-                foreach (var line in stored.TransactionLines ?? new List<TransactionLine>())
-                {
-                    if (line.Id == 0) line.Id = _state.NextId();
-                    if (line.Uid == Guid.Empty) line.Uid = Guid.NewGuid();
-                }
                 if (customer != null)
                 {
                     stored.CustomerId = customer.Id;

@@ -159,30 +159,33 @@ namespace LoyaltyService
                 if (customer.Notes != null) state.Notes.AddRange(customer.Notes.Select(n => { n.CustomerId = customer.Id; return n; }));
                 customer.Notes = null;
             }
+            var ids = state.Data.Customers.Select(c => c.Id).Concat(state.Data.ShippingAddresses.Select(a => a.Id)).Concat(state.Data.PaymentMethods.Select(p => p.Id))
+                .Concat(state.Data.GroupMemberships.Select(m => m.Id)).Concat(state.Data.AlertNotifications.Select(a => a.Id)).Concat(state.Data.CustomerCoupons.Select(c => c.Id));
+            state._nextId = Math.Max(state._nextId, ids.DefaultIfEmpty(0).Max() + 1);
             foreach (var sale in state.Data.Transactions)
             {
                 var customer = state.Data.Customers.FirstOrDefault(c => c.Id == sale.CustomerId);
                 sale.CustomerUid = customer?.Uid ?? Guid.Empty;
                 sale.AccountNumber = customer?.AccountNumber;
-                state.Transactions.Add(sale);
-            }
-            var ids = state.Data.Customers.Select(c => c.Id).Concat(state.Data.ShippingAddresses.Select(a => a.Id)).Concat(state.Data.PaymentMethods.Select(p => p.Id))
-                .Concat(state.Data.GroupMemberships.Select(m => m.Id)).Concat(state.Data.AlertNotifications.Select(a => a.Id)).Concat(state.Data.CustomerCoupons.Select(c => c.Id));
-            state._nextId = Math.Max(state._nextId, ids.DefaultIfEmpty(0).Max() + 1);
-            foreach (var sale in state.Transactions)
-            {
                 if (sale.Id == 0) sale.Id = state.NextId();
-                if (sale.Uid == Guid.Empty) sale.Uid = Guid.NewGuid();
-                foreach (var line in sale.TransactionLines ?? new List<TransactionLine>())
-                {
-                    if (line.Id == 0) line.Id = state.NextId();
-                    if (line.Uid == Guid.Empty) line.Uid = Guid.NewGuid();
-                }
+                state.Identify(sale);
+                state.Transactions.Add(sale);
             }
             return state;
         }
 
         public int NextId() => _nextId++;
+
+        /// <summary>Gives the transaction and its lines the Uids, and the lines the ids, they lack.</summary>
+        public void Identify(Transaction transaction)
+        {
+            if (transaction.Uid == Guid.Empty) transaction.Uid = Guid.NewGuid();
+            foreach (var line in transaction.TransactionLines ?? new List<TransactionLine>())
+            {
+                if (line.Id == 0) line.Id = NextId();
+                if (line.Uid == Guid.Empty) line.Uid = Guid.NewGuid();
+            }
+        }
 
         /// <summary>Keeps an id given elsewhere from being handed out again.</summary>
         public int Reserve(int id)
