@@ -53,6 +53,17 @@ namespace LorlaVel.Tests
         }
 
         /// <summary>Finds a control of the form by its Name, however deeply nested.</summary>
+        /// <summary>Handles the thread's window messages until done says so, for 20 seconds at most.</summary>
+        public static void Pump(Func<bool> done)
+        {
+            var watch = System.Diagnostics.Stopwatch.StartNew();
+            while (!done() && watch.Elapsed < TimeSpan.FromSeconds(20))
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(10);
+            }
+        }
+
         public static T Find<T>(Control root, string name) where T : Control =>
             (T)root.Controls.Find(name, true).FirstOrDefault() ?? throw new InvalidOperationException(name + " not found on " + root.GetType().Name);
 

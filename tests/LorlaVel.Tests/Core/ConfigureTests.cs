@@ -1,7 +1,5 @@
 using System;
-using System.Diagnostics;
 using System.Linq;
-using System.Threading;
 using System.Windows.Forms;
 using LorlaVel.POSConnector.Core;
 using LorlaVel.POSConnector.Core.Configuration;
@@ -22,16 +20,6 @@ namespace LorlaVel.Tests.Core
         public ConfigureTests(LoyaltyServiceFixture service)
         {
             _service = service;
-        }
-
-        static void Pump(Func<bool> done)
-        {
-            var watch = Stopwatch.StartNew();
-            while (!done() && watch.Elapsed < TimeSpan.FromSeconds(20))
-            {
-                Application.DoEvents();
-                Thread.Sleep(10);
-            }
         }
 
         /// <summary>
@@ -75,7 +63,7 @@ namespace LorlaVel.Tests.Core
             {
                 var locked = AnswerMessageBox("OK");
                 form.Show();
-                Pump(() => locked() && client.Online);
+                FormDriver.Pump(() => locked() && client.Online);
             }
 
             Assert.True(client.EnabledAndOnline);
@@ -99,7 +87,7 @@ namespace LorlaVel.Tests.Core
             {
                 var answered = AnswerMessageBox("Yes");
                 form.Show();
-                Pump(() => answered() && !client.Enabled);
+                FormDriver.Pump(() => answered() && !client.Enabled);
             }
 
             ConnectorSettings.Initialize("reloaded");

@@ -1,5 +1,4 @@
 using System;
-using System.Diagnostics;
 using System.Linq;
 using System.Threading;
 using System.Threading.Tasks;
@@ -22,16 +21,6 @@ namespace LorlaVel.Tests.Core
         public CustomerViewTests(LoyaltyServiceFixture service)
         {
             _service = service;
-        }
-
-        static void Pump(Func<bool> done)
-        {
-            var watch = Stopwatch.StartNew();
-            while (!done() && watch.Elapsed < TimeSpan.FromSeconds(20))
-            {
-                Application.DoEvents();
-                Thread.Sleep(10);
-            }
         }
 
         /// <summary>The first row's cell under the column a person reads by its header.</summary>
@@ -69,10 +58,10 @@ namespace LorlaVel.Tests.Core
             {
                 view.Show();
                 var clubs = FormDriver.Find<DataGridView>(view, "clubsList");
-                Pump(() => FormDriver.Find<DataGridView>(view, "couponGrid").Rows.Count > 0);
+                FormDriver.Pump(() => FormDriver.Find<DataGridView>(view, "couponGrid").Rows.Count > 0);
                 ((ToolStrip)FormDriver.Find<Control>(view, "tsMenu")).Items["clubsButton"].PerformClick();
                 FormDriver.Find<Button>(view, "clubSignupButton").PerformClick();
-                Pump(() => clubs.Rows.Count > 0);
+                FormDriver.Pump(() => clubs.Rows.Count > 0);
 
                 Assert.True(driver.Done);
                 Assert.True(listShown);
@@ -99,7 +88,7 @@ namespace LorlaVel.Tests.Core
                 view.Show();
                 // The coupons are the last of the customer's lists to load.
                 var coupons = FormDriver.Find<DataGridView>(view, "couponGrid");
-                Pump(() => coupons.Rows.Count > 0);
+                FormDriver.Pump(() => coupons.Rows.Count > 0);
 
                 Assert.Equal("1001", FormDriver.Find<Label>(view, "accountNumberValueLabel").Text);
                 Assert.Equal("ada@example.com", FormDriver.Find<Label>(view, "emailAddressValueLabel").Text);
@@ -113,7 +102,7 @@ namespace LorlaVel.Tests.Core
                 var notes = FormDriver.Find<ListBox>(view, "notesListBox");
                 ((ToolStrip)FormDriver.Find<Control>(view, "tsMenu")).Items["notesButton"].PerformClick();
                 FormDriver.Find<Button>(view, "addNoteButton").PerformClick();
-                Pump(() => notes.Items.Count > 1);
+                FormDriver.Pump(() => notes.Items.Count > 1);
                 Assert.True(driver.Done);
                 Assert.Equal(note, ((CustomerNote)notes.Items[0]).Message);
             }
