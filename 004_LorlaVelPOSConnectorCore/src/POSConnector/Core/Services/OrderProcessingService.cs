@@ -398,7 +398,7 @@ namespace POSConnector.Core.Services
 
         public void DeleteGroupMembership(int id)
         {
-            CallService(svc => svc.DeleteSubscriberGroupMembershipAsync(DeviceKey, id));
+            CallService(svc => svc.DeleteSubscriberGroupMembership(DeviceKey, id));
         }
 
         public async Task DeleteGroupMembershipAsync(int id, CancellationToken token)
@@ -557,7 +557,7 @@ namespace POSConnector.Core.Services
 
         public void AddCustomerNote(int customerId, BLEntity.CustomerNote note)
         {
-            CallService(svc => svc.AddCustomerNoteAsync(DeviceKey, customerId, note));
+            CallService(svc => svc.AddCustomerNote(DeviceKey, customerId, note));
         }
 
         public async Task AddCustomerNoteAsync(int customerId, BLEntity.CustomerNote note, CancellationToken token)
