@@ -73,6 +73,11 @@ namespace LorlaVel.POSConnector.Core
             var productBalances = await _client.GridService.CustomerResource
                                                .GetFrequentBuyerProductBalancesAsync(_customerUid, _programBalance.RuleUid, CancellationToken.None);
 
+            if (IsDisposed || _formClosing)
+            {
+               return;
+            }
+
             LoadProductBalanceDataImpl(productBalances);
          }
          catch (OperationCanceledException)
@@ -81,7 +86,13 @@ namespace LorlaVel.POSConnector.Core
          }
          catch (Exception)
          {
-            // Any failure other than cancellation shows one message, owned by this form.
+            // Any failure other than cancellation shows one message, owned by this form, while it
+            // still exists.
+            if (IsDisposed)
+            {
+               return;
+            }
+
             MessageBox.Show(this,
                             "An error occured while contacting lorlaVel.",
                             "POS Connector for RMS",
@@ -92,7 +103,10 @@ namespace LorlaVel.POSConnector.Core
          {
             // Runs on success, failure and cancellation, so the marquee and its hint never stay
             // visible.
-            CloseProgress();
+            if (!IsDisposed)
+            {
+               CloseProgress();
+            }
          }
       }
 
