@@ -82,6 +82,7 @@ namespace LorlaVel.POSConnector.Core
       // okButton
       // 
       okButton.DialogResult = System.Windows.Forms.DialogResult.OK;
+      okButton.Enabled = false;
       okButton.Location = new System.Drawing.Point(172, 75);
       okButton.Name = "okButton";
       okButton.Size = new System.Drawing.Size(81, 35);
