@@ -54,15 +54,15 @@ namespace LorlaVel.POSConnector.Core
                               bool swiped,
                               decimal amount)
     {
-      // Both None values are rejected so every instance carries a real type and action; code,
+      // Both Undefined values are rejected so every instance carries a real type and action; code,
       // number, amount and swipe flag are taken as given, with no check for null, empty, zero or
       // negative values.
-      if (type == TenderTransactionType.None)
+      if (type == TenderTransactionType.Undefined)
       {
         // The message text says loyalty transaction although the class records a tender step.
         throw new ArgumentException("Loyalty transaction must have a type.");
       }
-      if (action == TenderActions.None)
+      if (action == TenderActions.Undefined)
       {
         throw new ArgumentException("Loyalty transaction must have an action.");
       }
