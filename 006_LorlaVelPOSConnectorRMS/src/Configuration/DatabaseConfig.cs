@@ -243,15 +243,15 @@ namespace LorlaVel.POSConnector.RMS.Configuration
         }
 
         /// <summary>
-        /// All three buttons stay disabled until the server, user and password boxes contain
-        /// non-blank text. The database name is not checked, and the password is checked twice.
+        /// All three buttons stay disabled until the server, database, user and password boxes
+        /// contain non-blank text.
         /// </summary>
         private bool ShouldEnableButtons()
         {
             if (_serverText.Text.Trim().Length == 0)
                 return false;
 
-            if (_passwordText.Text.Trim().Length == 0)
+            if (_databaseText.Text.Trim().Length == 0)
                 return false;
 
             if (_userText.Text.Trim().Length == 0)

@@ -227,7 +227,7 @@ namespace LorlaVel.POSConnector.RMS.Configuration
             if (_txtServer.Text.Trim().Length == 0)
                 return false;
 
-            if (_txtDBPassword.Text.Trim().Length == 0)
+            if (_txtDatabase.Text.Trim().Length == 0)
                 return false;
 
             if (_txtUser.Text.Trim().Length == 0)
