@@ -55,7 +55,7 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
 
         private void DelayDisplayTimer_Tick(object sender, System.EventArgs e)
         {            
-            if ((DialogResult != DialogResult.None))
+            if ((DialogResult == DialogResult.None))
             {
                 this.Visible = true;
             }            
@@ -206,6 +206,7 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
             // delayDisplayTimer
             // 
             this.delayDisplayTimer.Interval = 1000;
+            this.delayDisplayTimer.Tick += new System.EventHandler(this.DelayDisplayTimer_Tick);
             // 
             // bypassButton
             // 
