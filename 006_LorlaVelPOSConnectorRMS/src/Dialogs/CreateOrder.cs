@@ -921,6 +921,7 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
             this.cbShipLocations.Name = "cbShipLocations";
             this.cbShipLocations.Size = new Size( 321, 22 );
             this.cbShipLocations.TabIndex = 1;
+            this.cbShipLocations.SelectedIndexChanged += new EventHandler( this.ShippingAddress_SelectedIndexChanged );
             // 
             // shipRateWorker
             // 
