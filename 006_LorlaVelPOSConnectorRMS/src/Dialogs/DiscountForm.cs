@@ -58,8 +58,11 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
         private void ShowDiscounts()
         {
             // In automated mode a sale with no loyalty activity closes at once with OK, so the
-            // cashier never sees the dialog. Every other case shows the summary for review.
-            if (AutomatedProcessing && !LoyaltyEventsOccured(CalculatedCart.LoyaltySummary))
+            // cashier never sees the dialog, unless an order-level discount is combined with a gift
+            // card line. Every other case shows the summary for review.
+            if (AutomatedProcessing && !LoyaltyEventsOccured(CalculatedCart.LoyaltySummary)
+                && (CalculatedCart.Cart.Discount == 0
+                    || !CalculatedCart.Cart.Lines.Any(l => IsGiftCardProduct(l.ProductCode))))
             {
                 DialogResult = DialogResult.OK;
                 Close();
