@@ -189,10 +189,13 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
 
           if (doCredit == DialogResult.Yes)
           {
-            // The bool result is discarded. If the user picks Retry inside the fallback credit,
-            // that false is lost and the line is not repeated; the row is left with whatever
-            // status the credit set.
-            await this.SubmitGiftCreditAsync(index, transaction).ConfigureAwait(true);
+            // If the user picks Retry inside the fallback credit, the credit is repeated until it
+            // succeeds or the user cancels; the row is left with whatever status the credit set.
+            bool creditDone = false;
+            while (!creditDone)
+            {
+              creditDone = await this.SubmitGiftCreditAsync(index, transaction).ConfigureAwait(true);
+            }
           }
           else
           {
