@@ -155,7 +155,7 @@ namespace LorlaVel.POSConnector.RMS.HookProcessing
       using (var findCustomer = URLForm.Factory(LoyaltyClient, "POS/FindCustomer"))
       {
         findCustomer.CashierCode = Session.Cashier.Number;
-        findCustomer.IsManager = true;
+        findCustomer.IsManager = RMSHelpers.CashierIsManager(Session);
         var dialogResult = RMSHelpers.DisplayDialog(findCustomer);
         // Cancel is turned into OK once the POS customer has been synced from the service cart.
         // Callers then check CurrentCustomer instead of the dialog result.
