@@ -477,6 +477,18 @@ namespace LorlaVel.POSConnector.RMS
         }
       }
 
+      if (totalTax != 0m)
+      {
+        try
+        {
+          _session.Transaction.CreateEntry(_client.DeviceSettings.SalesTaxLookupCode, -1m, 0m, totalTax);
+        }
+        catch (Exception ex_)
+        {
+          MessageBox.Show(this, string.Format("Unable to add item {0}. {1}", _client.DeviceSettings.SalesTaxLookupCode, ex_.Message), "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+        }
+      }
+
       // Save off the return so we can pass it to the print manager.  The device device will clear the TransactionReturn
       // in Session.InitializeTransaction so we need to do this before calling Close.
       POSTransInfo.Current.TransReturn = _transReturn;
