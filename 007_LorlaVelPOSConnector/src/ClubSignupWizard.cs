@@ -47,6 +47,7 @@ namespace LorlaVel.POSConnector
         private Dictionary<int, ComboBox> _customCodeControls;
         private bool _customCodeLayoutComplete;
         private bool _locationsLoaded;
+        private bool _saveFailed;
         /// <summary>
         /// Nothing assigns this in create mode, so it keeps its default of Create, the first enum
         /// value. Back-navigation from the summary and ProcessMembership both depend on that.
@@ -596,7 +597,7 @@ namespace LorlaVel.POSConnector
                         cbShippingAddress.SelectedIndex = 0;
                     }
                 }
-                signupWizard.NextEnabled = (cbPickupLocations.SelectedIndex != -1);
+                signupWizard.NextEnabled = (cbShippingAddress.SelectedIndex != -1);
 
                 // Edit is enabled only when an address is selected.
                 btnEditShipAddress.Enabled = (cbShippingAddress.SelectedIndex == -1) ? false : true;
@@ -969,6 +970,13 @@ namespace LorlaVel.POSConnector
                     break;
 
                 case WizardPages.Progress:
+                    // After a failed save, Next (shown as Retry) saves again instead of advancing.
+                    if (_saveFailed && e.NewIndex > e.CurrentIndex)
+                    {
+                        e.Cancel = true;
+                        _saveFailed = false;
+                        ProcessMembership();
+                    }
                     break;
             }
         }
@@ -1063,11 +1071,22 @@ namespace LorlaVel.POSConnector
                     OrderProcessingWse orderSvc = CustomerView.GetOrderProcessingWebService();
 
                     ProblemReport[] problems;
-                    orderSvc.SaveShippingAddress(dlg.ShippingAddress, false, false, out problems);
+                    ShippingAddress address = orderSvc.SaveShippingAddress(dlg.ShippingAddress, false, false, out problems);
+                    if (address == null)
+                    {
+                        StringBuilder summary = new StringBuilder("Unable to save address:");
+                        summary.AppendLine();
+                        foreach (ProblemReport item in problems)
+                        {
+                            summary.AppendLine(item.Message);
+                        }
+                        MessageBox.Show(this, summary.ToString(), "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                        return;
+                    }
                     int index = cbShippingAddress.SelectedIndex;
                     cbShippingAddress.Items.RemoveAt(index);
                     // Reinserting at the same index refreshes the displayed text after editing.
-                    cbShippingAddress.Items.Insert(index, new ShippingAddressWrapper(dlg.ShippingAddress));
+                    cbShippingAddress.Items.Insert(index, new ShippingAddressWrapper(address));
                     cbShippingAddress.SelectedIndex = index;
                 }
             }
@@ -1172,6 +1191,7 @@ namespace LorlaVel.POSConnector
             {
                 GARLAVEXMessageBox.Show(this, "An error has occured while attempting to save this membership.  Please try again.\r\n\r\nIf this error persists, please contact technical support.", "LorlaVel Club Membership", null, e.Error);
                 signupWizard.NextText = "Retry";
+                _saveFailed = true;
             }
             else
             {
