@@ -109,8 +109,8 @@ namespace LorlaVel.POSConnector
                 StringBuilder sbPrograms = new StringBuilder();
                 foreach (LoyaltyProgramMembership membership in _customer.ProgramMemberships)
                 {
-                    // Memberships without a loaded program are left out of the text here, though
-                    // the discount rule grid below still reads every membership's program.
+                    // Memberships without a loaded program are left out of the text here, as they
+                    // are from the discount rule grid below.
                     if (membership.LoyaltyProgram != null)
                     {
                         sbPrograms.AppendFormat("{0}, ", membership.LoyaltyProgram.Name);
@@ -235,6 +235,10 @@ namespace LorlaVel.POSConnector
                 foreach (LoyaltyProgramMembership membership in _customer.ProgramMemberships)
                 {
                     // update discount rule grid
+                    if (membership.LoyaltyProgram == null)
+                    {
+                        continue;
+                    }
                     this.discountList.Rows.Add(membership.Id, membership.LoyaltyProgram.Name, membership.Updated, membership.LoyaltyProgram.Status.ToString(), "Scp", "Pri", "Exc");
                 }
 
