@@ -262,6 +262,8 @@ namespace LorlaVel.POSConnector
         {
             // Rows whose first cell reads "Available" go to pickup. Any other status opens the
             // order details.
+            if (orderPickupList.SelectedRows.Count == 0)
+                return;
             if ((string)orderPickupList.SelectedRows[0].Cells[0].Value == "Available")
                 btnPickupOrder_Click(sender, e);
             else
