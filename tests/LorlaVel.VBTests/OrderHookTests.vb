@@ -71,7 +71,8 @@ Public Class OrderHookTests
         Dim sale = client.LegacyService.SubmitTransactionWithBalances(New Legacy.Transaction With {
             .StoreId = 2, .ExternalKey = "H-7001", .CustomerId = 1,
             .TransactionLines = New List(Of Legacy.TransactionLine) From {
-                New Legacy.TransactionLine With {.LookupCode = "MUG", .Description = "Coffee mug", .Price = 12D, .Quantity = 2, .ExternalKey = "1", .TaxDetails = New List(Of Legacy.TaxDetail)}}},
+                New Legacy.TransactionLine With {.LookupCode = "MUG", .Description = "Coffee mug", .Price = 12D, .Quantity = 2, .ExternalKey = "1", .Tax = 1.92D,
+                    .TaxDetails = New List(Of Legacy.TaxDetail) From {New Legacy.TaxDetail With {.TaxCode = "ST", .TaxRate = 8D}}}}},
             Nothing, False, False, False)
         Assert.NotNull(sale.Value)
         ' The store is the RMS database, with the return button; the client holds another customer.
@@ -93,9 +94,13 @@ Public Class OrderHookTests
         End Using
 
         Assert.Contains("Return: LorlaVel.RMSComHooks.MultiStoreReturnHook.Process -> True", _output.ToString())
-        Dim entry = pos.Session.Transaction.Entries.Cast(Of RmsPos.Entry)().Single()
-        Assert.Equal("MUG", entry.Item.ItemLookupCode)
+        Dim entries = pos.Session.Transaction.Entries.Cast(Of RmsPos.Entry)().ToList()
+        Dim entry = entries.Single(Function(e) e.Item.ItemLookupCode = "MUG")
         Assert.Equal(-2D, entry.QuantityPurchased)
+        ' The 8% tax on the two mugs goes back on one sales tax line.
+        Dim tax = entries.Single(Function(e) e.Item.ItemLookupCode = "SALESTAX")
+        Assert.Equal(-1D, tax.QuantityPurchased)
+        Assert.Equal(1.92D, tax.Price)
         Assert.Equal(sale.Value.Uid, POSTransInfo.Current.TransReturn.Uid)
         ' The return's customer reaches the client, so the tender takes the return.
         Assert.Equal("1001", client.CurrentCustomer.Code)
