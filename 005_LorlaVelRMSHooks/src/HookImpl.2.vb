@@ -1,4 +1,0 @@
-Imports lorlaVel.Objects
-Partial Class HookImpl
-
-End Class

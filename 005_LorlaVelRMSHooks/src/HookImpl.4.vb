@@ -1,4 +1,0 @@
-Imports LorlaVel.VSFramework.OrderProcessing
-
-Partial Class HookImpl
-End Class

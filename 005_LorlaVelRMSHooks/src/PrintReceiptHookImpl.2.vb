@@ -1,4 +1,0 @@
-Partial Public Class PrintReceiptHookImpl
-    Inherits BaseHookImpl
-
-End Class
