@@ -1040,13 +1040,7 @@ namespace LorlaVel.POSConnector
                     // own line.
                     if (address == null)
                     {
-                        StringBuilder summary = new StringBuilder("Unable to save address:");
-                        summary.AppendLine();
-                        foreach (ProblemReport item in problems)
-                        {
-                            summary.AppendLine(item.Message);
-                        }
-                        MessageBox.Show(this, summary.ToString(), "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                        ShowAddressProblems(problems);
                         return;
                     }
                     // The address returned by the service is appended and selected.
@@ -1056,6 +1050,20 @@ namespace LorlaVel.POSConnector
                 }
             }
         }
+        /// <summary>
+        /// Tells the user why a shipping address was not saved, one problem report a line.
+        /// </summary>
+        private void ShowAddressProblems(ProblemReport[] problems)
+        {
+            StringBuilder summary = new StringBuilder("Unable to save address:");
+            summary.AppendLine();
+            foreach (ProblemReport item in problems)
+            {
+                summary.AppendLine(item.Message);
+            }
+            MessageBox.Show(this, summary.ToString(), "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+        }
+
         private void btnEditAddress_Click(object sender, EventArgs e)
         {
             using (EditShippingAddress dlg = new EditShippingAddress())
@@ -1074,13 +1082,7 @@ namespace LorlaVel.POSConnector
                     ShippingAddress address = orderSvc.SaveShippingAddress(dlg.ShippingAddress, false, false, out problems);
                     if (address == null)
                     {
-                        StringBuilder summary = new StringBuilder("Unable to save address:");
-                        summary.AppendLine();
-                        foreach (ProblemReport item in problems)
-                        {
-                            summary.AppendLine(item.Message);
-                        }
-                        MessageBox.Show(this, summary.ToString(), "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                        ShowAddressProblems(problems);
                         return;
                     }
                     int index = cbShippingAddress.SelectedIndex;
