@@ -60,9 +60,7 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
             // In automated mode a sale with no loyalty activity closes at once with OK, so the
             // cashier never sees the dialog, unless an order-level discount is combined with a gift
             // card line. Every other case shows the summary for review.
-            if (AutomatedProcessing && !LoyaltyEventsOccured(CalculatedCart.LoyaltySummary)
-                && (CalculatedCart.Cart.Discount == 0
-                    || !CalculatedCart.Cart.Lines.Any(l => IsGiftCardProduct(l.ProductCode))))
+            if (AutomatedProcessing && !LoyaltyEventsOccured(CalculatedCart.LoyaltySummary) && !HasOrderDiscountWithGiftCards())
             {
                 DialogResult = DialogResult.OK;
                 Close();
@@ -144,16 +142,21 @@ namespace LorlaVel.POSConnector.RMS.Dialogs
         /// </summary>
         private bool CheckForOrderDiscountsWithGiftCards()
         {
-            // A cart without an order-level discount is always allowed, whatever its lines are.
-            if (CalculatedCart.Cart.Discount == 0)
-                return true;
-
-            if (!CalculatedCart.Cart.Lines.Any(l => IsGiftCardProduct(l.ProductCode)))
+            if (!HasOrderDiscountWithGiftCards())
                 return true;
 
             MessageBox.Show(this, "Order level discounts are not supported when activating or incrementing gift cards.  Please exclude all order level discounts or remove the gift card sales from the transaction before tendering.", "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Error);
 
             return false;
+        }
+
+        /// <summary>
+        /// An order-level discount together with a gift card line. A cart without an order-level
+        /// discount is always allowed, whatever its lines are.
+        /// </summary>
+        private bool HasOrderDiscountWithGiftCards()
+        {
+            return CalculatedCart.Cart.Discount != 0 && CalculatedCart.Cart.Lines.Any(l => IsGiftCardProduct(l.ProductCode));
         }
 
         /// <summary>
