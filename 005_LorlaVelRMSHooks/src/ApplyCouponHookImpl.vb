@@ -22,6 +22,7 @@ Public Class ApplyCouponHookImpl
             ' Focus returns to the register whatever the dialog result.
             POSConnector.RMS.RMSHelpers.SetFocusToRMS()
         End Using
+        Return True
     End Function
 
 End Class
