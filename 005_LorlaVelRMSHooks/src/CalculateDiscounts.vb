@@ -92,7 +92,7 @@ Public Class CalculateDiscounts
         Dim task = _client.Service.CartResource.CalculateAsync(_cartCalculation, _cancellationSource.Token)
 
         If Configuration.RMSConnectorSettings.Current.DelayLoyaltyCalculationCancelDialog Then
-            Me.delayDisplayTimer.Interval = Configuration.RMSConnectorSettings.Current.LoyaltyCalculationCancelDelayInSeconds
+            Me.delayDisplayTimer.Interval = CInt(Configuration.RMSConnectorSettings.Current.LoyaltyCalculationCancelDelayInSeconds * 1000)
             Me.delayDisplayTimer.Enabled = True
             Me.Visible = False
         Else
