@@ -133,7 +133,7 @@ Public Class CustomerDetailsHookImpl
 	Private Async Function DisableButtonProcessingAsync() As Task
 		If Not Session.Cashier.HasPrivilege(9) Then
 			Dim msg As String
-			If LoyaltyClient.Enabled Then
+			If LoyaltyClient.EnabledAndOnline Then
 				msg = "RMS Manager rights are required to disable lorlaVel loyalty processing."
 			Else
 				msg = "RMS Manager rights are required to enable lorlaVel loyalty processing."
@@ -178,7 +178,9 @@ Public Class CustomerDetailsHookImpl
 	Private Async Sub ConfigurationChanged(sender As Object, e As ConfigurationChangedEventArgs)
 		LoyaltyClient.UpdateSettings(ConnectorSettings.Current)
 		Await LoyaltyClient.RegisterAsync(RMSHelpers.GetNativeRMSParentWindow())
-		_customerDetailsForm.UpdateProcessingStatus()
+		If _customerDetailsForm IsNot Nothing Then
+			_customerDetailsForm.UpdateProcessingStatus()
+		End If
 	End Sub
 
 End Class
