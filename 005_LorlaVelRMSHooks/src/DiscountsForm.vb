@@ -57,16 +57,21 @@ Public Class DiscountsForm
     Private Function CheckForOrderDiscountsWithGiftCards() As Boolean
         'allow discounts as long as the entire cart does not contain any activate/inc gift card products
 
-        If _calculatedCart.Cart.Discount = 0 Then Return True
-
-        ' A single gift card line anywhere in the cart blocks the order discount.
-        If Not _calculatedCart.Cart.Lines.Any(Function(line) IsGiftCardProduct(line.ProductCode)) Then
+        If Not HasOrderDiscountWithGiftCards() Then
             Return True
         Else
             MessageBox.Show(Me, "Order level discounts are not supported when activating or incrementing gift cards.  Please exclude all order level discounts or remove the gift card sales from the transaction before tendering.", "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' An order-level discount together with a gift card line. A single gift card line anywhere
+    ''' in the cart is enough.
+    ''' </summary>
+    Private Function HasOrderDiscountWithGiftCards() As Boolean
+        Return _calculatedCart.Cart.Discount <> 0 AndAlso _calculatedCart.Cart.Lines.Any(Function(line) IsGiftCardProduct(line.ProductCode))
     End Function
 
     Private Function IsGiftCardProduct(lookupCode As String)
@@ -158,9 +163,10 @@ Public Class DiscountsForm
 
         End If
 
-        ' Unattended runs with no coupons close with OK at once. This count includes coupons that
-        ' were not redeemed, so any coupon at all keeps the dialog open.
-        If _AutomatedProcessing AndAlso _calculatedCart.LoyaltySummary.AppliedCoupons.Count = 0 Then
+        ' Unattended runs with no coupons close with OK at once, unless an order discount meets a
+        ' gift card sale. This count includes coupons that were not redeemed, so any coupon at all
+        ' keeps the dialog open.
+        If _AutomatedProcessing AndAlso _calculatedCart.LoyaltySummary.AppliedCoupons.Count = 0 AndAlso Not HasOrderDiscountWithGiftCards() Then
             DialogResult = Windows.Forms.DialogResult.OK
             Close()
         Else
