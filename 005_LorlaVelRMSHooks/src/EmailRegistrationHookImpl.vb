@@ -37,5 +37,6 @@ Public Class EmailRegistrationHookImpl
         End Using
 
         RMSHelpers.SetFocusToRMS()
+        Return True
     End Function
 End Class
