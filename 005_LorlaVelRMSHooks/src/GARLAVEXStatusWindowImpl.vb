@@ -223,7 +223,7 @@ Public Class GARLAVEXStatusWindowImpl
 
             Dim title As String = CStr(Me.GetProperty(metadata.Title.PropertyName))
             If Not String.IsNullOrEmpty(title) Then
-                html.AppendFormat("<div class=""title"">{0}</div>", title)
+                html.AppendFormat("<div class=""title"">{0}</div>", EncodeText(title))
             End If
 
             ' With a logo, the grid sits in the left cell of an outer table. The closing tags
