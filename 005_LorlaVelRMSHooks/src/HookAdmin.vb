@@ -60,6 +60,7 @@ Public Class HookAdmin
 
         regKey.SetValue("Count", CStr(hookNum))
         Log("Complete: " & hookNum.ToString & " hooks.")
+        regKey.Close()
     End Sub
 
     Public Sub RemoveCoreHooks()
@@ -83,6 +84,7 @@ Public Class HookAdmin
                 Log("Found existing hook " & ObjectName & " at " & thisRegKey.Name)
                 Exit For
             End If
+            lookRegKey.Close()
         Next
         If IsNothing(thisRegKey) Then
             ' New hooks take the slot named after the current count, zero-padded, e.g. count 5
@@ -103,6 +105,7 @@ Public Class HookAdmin
         Catch ex As Exception
             Log("Hook creation failed for " & Name & ".")
         End Try
+        thisRegKey.Close()
         Return created
 
     End Function
@@ -128,9 +131,11 @@ Public Class HookAdmin
                     renumRegKey.SetValue("HookType", thisRegKey.GetValue("HookType"))
                     renumRegKey.SetValue("ObjectName", thisRegKey.GetValue("ObjectName"))
                     renumRegKey.SetValue("Parameter", thisRegKey.GetValue("Parameter"))
+                    renumRegKey.Close()
                 End If
                 j += 1
             End If
+            thisRegKey.Close()
         Next
         ' Clamped at zero in case more of our hooks were found than Count recorded.
         regKey.SetValue("Count", CStr(Math.Max(hookNum, 0)))
@@ -143,8 +148,10 @@ Public Class HookAdmin
             clearRegKey.SetValue("HookType", "0")
             clearRegKey.SetValue("ObjectName", "")
             clearRegKey.SetValue("Parameter", "0")
+            clearRegKey.Close()
             j += 1
         End While
+        regKey.Close()
 
     End Sub
 

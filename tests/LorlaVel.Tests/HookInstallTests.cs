@@ -28,6 +28,14 @@ namespace LorlaVel.Tests
             hook.SetValue("HookType", hookType);
         }
 
+        // HookInstall closes the Hooks key when it ends, and Mono's registry then drops every handle
+        // this process holds on that key, so the test opens it again after each run.
+        static RegistryKey RunHookInstall(string argument)
+        {
+            TestEnvironment.Run(HookInstall, argument);
+            return Registry.LocalMachine.OpenSubKey(TestEnvironment.HooksKey);
+        }
+
         static string[] ObjectNames(RegistryKey hooks) =>
             hooks.GetSubKeyNames().OrderBy(n => n).Select(n => (string)hooks.OpenSubKey(n).GetValue("ObjectName", "")).ToArray();
 
@@ -36,8 +44,8 @@ namespace LorlaVel.Tests
         {
             var hooks = CreateHooksKeyWithOtherVendor();
 
-            TestEnvironment.Run(HookInstall, "SET");
-            TestEnvironment.Run(HookInstall, "set");
+            RunHookInstall("SET");
+            hooks = RunHookInstall("set");
 
             var names = ObjectNames(hooks);
             Assert.Equal("6", hooks.GetValue("Count"));
@@ -45,7 +53,7 @@ namespace LorlaVel.Tests
                 "LorlaVel.RMSComHooks.TenderHook", "LorlaVel.RMSComHooks.PrintReceiptHook", "LorlaVel.RMSComHooks.TenderEndHook" }, names.Take(6));
             Assert.Equal("7", hooks.OpenSubKey("001").GetValue("HookType"));
 
-            TestEnvironment.Run(HookInstall, "CLEAR");
+            hooks = RunHookInstall("CLEAR");
 
             Assert.Equal("1", hooks.GetValue("Count"));
             Assert.Equal("Other.Vendor.Hook", ObjectNames(hooks)[0]);
@@ -60,7 +68,7 @@ namespace LorlaVel.Tests
             WriteHook(hooks, "001", "Other.Vendor.Hook", "3");
             hooks.SetValue("Count", "2");
 
-            TestEnvironment.Run(HookInstall, "CLEAR");
+            hooks = RunHookInstall("CLEAR");
 
             Assert.Equal("1", hooks.GetValue("Count"));
             Assert.Equal("Other.Vendor.Hook", hooks.OpenSubKey("000").GetValue("ObjectName"));
