@@ -112,7 +112,7 @@ Partial Class LoyaltyReturnForm
         Me.AcceptButton = Me.okButton
         Me.AutoScaleDimensions = New System.Drawing.SizeF(5.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.CancelButton = Me.CancelButton
+        MyBase.CancelButton = Me.CancelButton
         Me.ClientSize = New System.Drawing.Size(250, 97)
         Me.Controls.Add(Me.LoyaltyPointsToAwardLabel)
         Me.Controls.Add(Me.loyaltyPointsRadioButton)
