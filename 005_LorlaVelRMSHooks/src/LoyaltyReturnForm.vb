@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports LorlaVel.POSConnector.Core
 
 Public Class LoyaltyReturnForm
@@ -67,9 +68,9 @@ Public Class LoyaltyReturnForm
             Exit Sub
         End If
 
-        ' The Integer field is passed to a Decimal parameter, so a fractional entry such as 2.5 is
-        ' rounded to 2 rather than rejected.
-        If Not Decimal.TryParse(txtPointsReturned.Text, _returnedPoints) OrElse (_maximumPoints >= 0 AndAlso (_returnedPoints < 0 OrElse _returnedPoints > _maximumPoints) OrElse _maximumPoints < 0 AndAlso (_returnedPoints > 0 OrElse _returnedPoints < _maximumPoints)) Then
+        ' The entry is parsed as an Integer, so a fractional entry such as 2.5 is rejected rather
+        ' than rounded; a zero fraction such as 2.0 is still accepted.
+        If Not Integer.TryParse(txtPointsReturned.Text, NumberStyles.Number, CultureInfo.CurrentCulture, _returnedPoints) OrElse (_maximumPoints >= 0 AndAlso (_returnedPoints < 0 OrElse _returnedPoints > _maximumPoints) OrElse _maximumPoints < 0 AndAlso (_returnedPoints > 0 OrElse _returnedPoints < _maximumPoints)) Then
             MessageBox.Show(String.Format("Points returned must be an integer number between 0 and {0}.", _maximumPoints), "lorlaVel POS Connector", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Me.DialogResult = Windows.Forms.DialogResult.None
         End If
