@@ -23,6 +23,7 @@ Public Class OrderPreviewForm
     ''' the columns alone.
     ''' </summary>
     Private handleResize As Boolean = False
+    Private _boldFont As Font
     Public Property CalculatedCart As CalculatedCart
 
     Private Sub lbEntry_Resize(sender As Object, e As EventArgs) Handles lbEntry.Resize
@@ -45,7 +46,8 @@ Public Class OrderPreviewForm
             ' Any product or order discount on a line makes the whole row bold.
             If (line.Discount + line.OrderDiscount) > 0 Then
                 hasDiscount = True
-                NewFont = New Font(Font, FontStyle.Bold)
+                If _boldFont Is Nothing Then _boldFont = New Font(Font, FontStyle.Bold)
+                NewFont = _boldFont
             End If
 
             Dim discountReasonCodeDisp = ""
@@ -104,5 +106,9 @@ Public Class OrderPreviewForm
             subtotal = subtotal + ext
         Next
         lblSubTotalAmount.Text = subtotal.ToString("C")
+    End Sub
+
+    Private Sub OrderPreviewForm_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If _boldFont IsNot Nothing Then _boldFont.Dispose()
     End Sub
 End Class
