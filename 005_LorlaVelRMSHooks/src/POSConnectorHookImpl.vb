@@ -48,6 +48,7 @@ Public Class POSConnectorHookImpl
         End Try
 
         RMSHelpers.SetFocusToRMS()
+        Return True
     End Function
 
     ''' <summary>
