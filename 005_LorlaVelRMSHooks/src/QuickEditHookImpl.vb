@@ -32,6 +32,7 @@ Public Class QuickEditHookImpl
         End Using
 
         POSConnector.RMS.RMSHelpers.SetFocusToRMS()
+        Return True
 
     End Function
 
