@@ -29,6 +29,7 @@ Public Class QuickSignupHookImpl
         End Using
 
         POSConnector.RMS.RMSHelpers.SetFocusToRMS()
+        Return True
 
     End Function
 
