@@ -113,8 +113,13 @@ Public Class RMSConfig
             ButtonBuilder.AddButton(Global.LorlaVel.VSFramework.Entities.ButtonType.RunsFunction, "Loyalty Tender", "LorlaVel.RMSComHooks.LoyaltyTenderHook", btnLocation)
         End If
 
+        ' No checkbox sets GiftCards, so it is carried over from the flags read when the form loaded.
+        myHooks = myHooks Or (InstalledHooks And HookList.GiftCards)
+
         ' Stored as an Integer so Load can cast it straight back to HookList.
-        Registry.LocalMachine.CreateSubKey(RegKeySettings).SetValue(RegValueHooks, CType(myHooks, Integer))
+        Using settingsKey = Registry.LocalMachine.CreateSubKey(RegKeySettings)
+            settingsKey.SetValue(RegValueHooks, CType(myHooks, Integer))
+        End Using
 
         ' No checkbox sets GiftCards, so this follows the flags read when the form loaded.
         HookUserSettings.Current.EnableGiftCardSupport = (InstalledHooks And HookList.GiftCards) = HookList.GiftCards
@@ -131,7 +136,9 @@ Public Class RMSConfig
         Dim htmlFilename = Path.Combine(appFolder, "Images\status.htm")
 
         ' update the HTML file for the main RMS information screen
-        Registry.LocalMachine.CreateSubKey(RmsAppUserHive).SetValue(RegKeyTransactionWebStatusFilename, htmlFilename)
+        Using displayKey = Registry.LocalMachine.CreateSubKey(RmsAppUserHive)
+            displayKey.SetValue(RegKeyTransactionWebStatusFilename, htmlFilename)
+        End Using
     End Sub
 
     Private Sub RMSConfig_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -139,15 +146,17 @@ Public Class RMSConfig
         Try
             ' CreateSubKey also creates the key when absent, which needs write access to
             ' LocalMachine; any failure falls to the Catch below.
-            Dim key = Registry.LocalMachine.CreateSubKey(RegKeySettings)
-            Dim myHooks = key.GetValue(RegValueHooks)
+            Dim myHooks As Object
+            Using key = Registry.LocalMachine.CreateSubKey(RegKeySettings)
+                myHooks = key.GetValue(RegValueHooks)
+            End Using
 
             ' First-run default when no value is stored: LoyaltyTender and EmailRegistration stay
             ' off.
             InstalledHooks = HookList.Director Or HookList.Discounting Or HookList.CustomerView Or HookList.GiftCards Or HookList.Shipping
             ' A stored value replaces the defaults entirely; for example, 0 leaves every box
             ' unchecked.
-            If key.GetValue(RegValueHooks) IsNot Nothing Then InstalledHooks = CType(myHooks, HookList)
+            If myHooks IsNot Nothing Then InstalledHooks = CType(myHooks, HookList)
 
             ' Boxes are only ever set to True here, so unchecked relies on the designer defaults.
             If (InstalledHooks And HookList.Director) = HookList.Director Then cbDirector.Checked = True
@@ -157,7 +166,8 @@ Public Class RMSConfig
             If (InstalledHooks And HookList.LoyaltyTender) = HookList.LoyaltyTender Then cbLoyaltyTender.Checked = True
             If (InstalledHooks And HookList.EmailRegistration) = HookList.EmailRegistration Then cbEmailRegistration.Checked = True
         Catch
-            'ignore don't want to stop the form from opening
+            'don't want to stop the form from opening, but OK must not save settings that were never read
+            btnOK.Enabled = False
         End Try
     End Sub
 
