@@ -30,5 +30,6 @@ Public Class RecordVisitHookImpl
         End Using
 
         POSConnector.RMS.RMSHelpers.SetFocusToRMS()
+        Return True
     End Function
 End Class
