@@ -143,6 +143,7 @@ Partial Public Class TenderHookImpl
 
             Dim giftCardsTotal As Decimal = 0D
             Dim GiftCardNumber As String = ""
+            Dim startCount As Integer = GetTransInfo.GiftCardTransactionList.Count
 
             Do
 
@@ -162,8 +163,11 @@ Partial Public Class TenderHookImpl
                         giftCardsTotal += giftForm.CardAmount
                         If Not giftForm.ProcessMoreCards Then Exit Do
                     Else
-                        ' Cancelling returns False, but cards added on earlier passes stay in the
-                        ' list.
+                        ' Cancelling returns False and drops cards added on earlier passes from
+                        ' the list.
+                        Do While GetTransInfo.GiftCardTransactionList.Count > startCount
+                            GetTransInfo.GiftCardTransactionList.RemoveAt(GetTransInfo.GiftCardTransactionList.Count - 1)
+                        Loop
                         Return False
                     End If
                 End Using
