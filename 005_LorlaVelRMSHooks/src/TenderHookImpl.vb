@@ -41,7 +41,7 @@ Partial Public Class TenderHookImpl
                 If CheckForOfflineTag() Then
                     Return True
                 Else
-                    Return True
+                    Return False
                 End If
             End If
         End If
@@ -162,7 +162,7 @@ Partial Public Class TenderHookImpl
         For Each entry As Object In Session.Transaction.Entries
             ' The increment code is excluded here because an increment lookup code can also start
             ' with the activate code when it is the longer prefix.
-            If (entry.Item.LookupCode.StartsWith(LoyaltyClient.DeviceSettings.GiftCardActivateLookupCode, StringComparison.InvariantCultureIgnoreCase)) AndAlso Not (entry.Item.LookupCode.StartsWith(LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode, StringComparison.InvariantCultureIgnoreCase)) AndAlso LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode.Length > LoyaltyClient.DeviceSettings.GiftCardActivateLookupCode.Length Then
+            If (entry.Item.LookupCode.StartsWith(LoyaltyClient.DeviceSettings.GiftCardActivateLookupCode, StringComparison.InvariantCultureIgnoreCase)) AndAlso Not (LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode.Length > LoyaltyClient.DeviceSettings.GiftCardActivateLookupCode.Length AndAlso entry.Item.LookupCode.StartsWith(LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode, StringComparison.InvariantCultureIgnoreCase)) Then
                 ' One dialog per card. Math.Abs makes a quantity of -2 still prompt twice.
                 For i As Integer = 1 To Math.Abs(entry.QuantityPurchased)
                     Using giftForm As New GiftForm(LoyaltyClient)

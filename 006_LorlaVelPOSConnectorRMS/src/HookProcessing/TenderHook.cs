@@ -681,13 +681,13 @@ namespace LorlaVel.POSConnector.RMS.HookProcessing
 
             foreach (POSTransactionEntry entry in Session.Transaction.Entries)
             {
-                // An entry is an activation only if its code starts with the activate prefix, does
-                // not start with the increment prefix, and the increment prefix is longer. This
-                // lets the increment prefix extend the activate prefix without an increment line
-                // counting as an activation.
+                // An entry is an activation if its code starts with the activate prefix, unless
+                // the increment prefix is longer and the code starts with it too. This lets the
+                // increment prefix extend the activate prefix without an increment line counting
+                // as an activation.
                 if ((entry.Item.LookupCode.StartsWith(LoyaltyClient.DeviceSettings.GiftCardActivateLookupCode, StringComparison.InvariantCultureIgnoreCase)) &&
-                   (!entry.Item.LookupCode.StartsWith(LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode, StringComparison.InvariantCultureIgnoreCase)) &&
-                   (LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode.Length > LoyaltyClient.DeviceSettings.GiftCardActivateLookupCode.Length))
+                   !((LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode.Length > LoyaltyClient.DeviceSettings.GiftCardActivateLookupCode.Length) &&
+                     entry.Item.LookupCode.StartsWith(LoyaltyClient.DeviceSettings.GiftCardIncrementLookupCode, StringComparison.InvariantCultureIgnoreCase)))
                 {
                     // Activation prompts one dialog per unit. The quantity is truncated toward
                     // zero after Math.Abs, so 2.7 units gives 2 dialogs and a negative return

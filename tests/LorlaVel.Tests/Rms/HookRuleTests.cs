@@ -128,9 +128,14 @@ namespace LorlaVel.Tests.Rms
             Assert.All(POSTransInfo.Current.GiftCardTransactionList, t => Assert.Equal(TenderActions.Charge, t.Action));
         }
 
-        [Fact]
-        public void TenderActivatesTheGiftCardSoldOnTheSaleForItsPrice()
+        [Theory]
+        [InlineData("GIFTCARDINC")]
+        // A device whose top-up code is no longer than its activation code.
+        [InlineData("GCTOPUP")]
+        public void TenderActivatesTheGiftCardSoldOnTheSaleForItsPrice(string incrementLookupCode)
         {
+            // The profile's top-up code; the next test's registration reads the profile again.
+            _client.DeviceSettings.GetType().GetProperty(nameof(IDeviceSettings.GiftCardIncrementLookupCode)).SetValue(_client.DeviceSettings, incrementLookupCode);
             // The gift card item the device profile names, as the RMS database holds it.
             var item = (RMSProduct)DBEntityMapper.GetMapper<RMSProduct>().LoadByBusinessKey(_client.DeviceSettings.GiftCardActivateLookupCode);
             _store.Items.Add(new RmsPos.Item { Id = item.LocalId, ItemLookupCode = item.ItemLookupCode, Description = item.Description, Price = item.Price });
