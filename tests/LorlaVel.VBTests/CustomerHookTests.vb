@@ -64,6 +64,7 @@ Public Class CustomerHookTests
         Assert.Equal("1001", account)
         Assert.Contains("Configure Database", items)
         Assert.Contains("Disable lorlaVel", items)
+        Assert.Contains("POSConnectorHook: LorlaVel.RMSComHooks.POSConnectorHook.Process -> True", _output.ToString())
     End Sub
 
     <Fact>
@@ -77,6 +78,7 @@ Public Class CustomerHookTests
         Assert.Equal("Turing", POSTransInfo.Current.LoadedCustomer.LastName)
         Assert.Equal("Turing", _hooks.Client.CurrentCustomer.LastName)
         Assert.NotEqual(0, POSTransInfo.Current.RMSCustomerId)
+        Assert.Contains("QuickSignupHook: LorlaVel.RMSComHooks.QuickSignupHook.Process -> True", _output.ToString())
     End Sub
 
     <Fact>
@@ -89,6 +91,7 @@ Public Class CustomerHookTests
 
         Assert.Equal("edsger@example.com", _hooks.Client.CurrentCustomer.EmailAddress)
         Assert.Equal(_hooks.Client.CurrentCustomer.Code, CStr(_hooks.Db.Scalar("SELECT accountnumber FROM customer WHERE id = " & POSTransInfo.Current.RMSCustomerId)))
+        Assert.Contains("EmailRegistrationHook: LorlaVel.RMSComHooks.EmailRegistrationHook.Process -> True", _output.ToString())
     End Sub
 
     <Fact>
