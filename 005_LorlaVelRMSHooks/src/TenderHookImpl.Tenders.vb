@@ -165,9 +165,7 @@ Partial Public Class TenderHookImpl
                     Else
                         ' Cancelling returns False and drops cards added on earlier passes from
                         ' the list.
-                        Do While GetTransInfo.GiftCardTransactionList.Count > startCount
-                            GetTransInfo.GiftCardTransactionList.RemoveAt(GetTransInfo.GiftCardTransactionList.Count - 1)
-                        Loop
+                        GetTransInfo.GiftCardTransactionList.RemoveRange(startCount, GetTransInfo.GiftCardTransactionList.Count - startCount)
                         Return False
                     End If
                 End Using
