@@ -31,7 +31,7 @@ Partial Class OrderPreviewForm
         Me.Discount = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.OrderDiscount = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.ExtendedPrice = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.Tax = New System.Windows.Forms.DataGridViewCheckBoxColumn()
+        Me.Tax = New System.Windows.Forms.DataGridViewTextBoxColumn()
         CType(Me.lbEntry, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.Panel1.SuspendLayout()
         Me.SuspendLayout()
@@ -198,5 +198,5 @@ Partial Class OrderPreviewForm
     Friend WithEvents Discount As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents OrderDiscount As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents ExtendedPrice As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents Tax As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents Tax As System.Windows.Forms.DataGridViewTextBoxColumn
 End Class
