@@ -126,6 +126,8 @@ Partial Public Class TenderHookImpl
                     Dim tenderResult As DialogResult = RMSHelpers.DisplayDialog(giftForm)
                     If tenderResult = DialogResult.OK Then
                         POSTransInfo.Current.LoyaltyTenderAmount = giftForm.LoyaltyApplied
+                        ' The amount replaces the one applied before, so its earlier reduce entry goes too.
+                        POSTransInfo.Current.GiftCardTransactionList.RemoveAll(Function(t) t.Action = TenderActions.Reduce)
                         POSTransInfo.Current.GiftCardTransactionList.Add(New TenderTransaction(TenderTransactionType.GiftCard, TenderActions.Reduce, String.Empty, False, giftForm.LoyaltyApplied))
                     Else
                         Return False
