@@ -121,8 +121,7 @@ namespace LorlaVel.POSConnector.RMS.Configuration
     }
 
     /// <summary>
-    /// If no option is checked, the stored value is left unchanged. This method does not add the
-    /// settings to the list.
+    /// If no option is checked, the stored value is left unchanged.
     /// </summary>
     public bool ProcessOK(VSFramework.Configuration.SettingsList settings)
     {
@@ -139,6 +138,7 @@ namespace LorlaVel.POSConnector.RMS.Configuration
         RMSConnectorSettings.Current.SendDigitalReceipts = 2;
       }
 
+      settings.AddSettings(RMSConnectorSettings.Current);
       return true;
     }
   }
