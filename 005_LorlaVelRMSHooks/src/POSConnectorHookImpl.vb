@@ -186,5 +186,7 @@ Public Class POSConnectorHookImpl
             btnOffLine.Checked = True
             e.ConnectorOnline = False
         End If
+        ' The form read e.ConnectorOnline when this handler first awaited, so it is told again here.
+        If _customerViewForm IsNot Nothing Then _customerViewForm.SetOffLine(Not e.ConnectorOnline)
     End Sub
 End Class
