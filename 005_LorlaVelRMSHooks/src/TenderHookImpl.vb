@@ -505,7 +505,9 @@ Partial Public Class TenderHookImpl
                             Dim RMSLoyaltyTender As RMSTender = tenderMapper.Load(posTender.TenderId)
 
                             ' The loyalty use is recorded in the same list as gift card
-                            ' transactions.
+                            ' transactions. The amount replaces the one applied before, so its
+                            ' earlier use entry goes too.
+                            POSTransInfo.Current.GiftCardTransactionList.RemoveAll(Function(t) t.Action = TenderActions.Use)
                             POSTransInfo.Current.GiftCardTransactionList.Add(New TenderTransaction(TenderTransactionType.LoyaltyTender, TenderActions.Use, RMSLoyaltyTender.Code,
                                                                                                    String.Empty, False, dialogLoyalty.LoyaltyApplied))
                         Else
